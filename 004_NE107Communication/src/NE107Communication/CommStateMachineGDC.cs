@@ -1,0 +1,7 @@
+namespace NE107Communication
+{
+    public class CommStateMachineGDC : CommStateMachine
+    {
+
+    }
+}

@@ -1,0 +1,6 @@
+namespace NE107Communication
+{
+    public class Constants
+    {
+    }
+}

@@ -1,0 +1,10 @@
+namespace NE107Communication
+{
+	public enum StatusState
+	{
+		OFFLINE,
+		READING,
+		UPDATED,
+		FAILED
+	}
+}

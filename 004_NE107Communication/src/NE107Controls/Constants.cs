@@ -1,0 +1,42 @@
+namespace NE107Controls
+{
+	public class Constants
+	{
+		public static string NE107_DICTIONARY						= "NE107StatusHandling";
+		public static string TEXTREF_MAPPING_HEADLINE		= "$NE107_LABEL_MAPPING_HEADLINE";
+		public static string TEXTREF_MAPPING_GROUPLABEL = "$NE107_LABEL_MAPPING_GROUPS";
+		public static string TEXTREF_MAPPING_STATUSLABEL = "$NE107_LABEL_MAPPING_STATUS";
+		public static string TEXTREF_MAPPING_DESCLABEL	= "$NE107_LABEL_MAPPING_DESC";
+		public static string TEXTREF_MAPPING_MEASLABEL	= "$NE107_LABEL_MAPPING_MEAS";
+		public static string TEXTREF_GROUPDESC					= "$NE107_LABEL_GROUPDESC";
+		public static string TEXTREF_EVENTDESC					= "$NE107_LABEL_EVENTDESC";
+		public static string TEXTREF_EVENTMEAS					= "$NE107_LABEL_EVENTMEAS";
+		public static string TEXTREF_EVENTMASK					= "$NE107_LABEL_EVENTMASK";
+		public static string TEXTREF_EVENTMASKFIXED			= "$NE107_LABEL_EVENTMASKFIXED";
+		public static string TEXTREF_READFROMDEVICE			= "$NE107_LABEL_READFROMDEVICE";
+		public static string TEXTREF_DETAILEDINFO				= "$NE107_LABEL_DETAILEDINFO";
+		public static string TEXTREF_CURRENTSTATUS			= "$NE107_LABEL_CURRENTSTATUS";
+		public static string TEXTREF_GROUPMAPPINGHINT			= "$NE107_LABEL_MAPPINGHINT";
+		
+		public static string TEXTREF_STATE_NOT_READ			= "$NE107_STATE_NOT_READ";
+		public static string TEXTREF_STATE_READING			= "$NE107_STATE_READING";
+		public static string TEXTREF_STATE_UPDATED			= "$NE107_STATE_UPDATED";
+		public static string TEXTREF_STATE_FAILED				= "$NE107_STATE_UPLOADFAIL";
+		public static string TEXTREF_OFFLINEERR					= "$NE107_ERR_OFFLINE";
+
+		public static string	TEXTREF_IDENT_MORESTATUS		= "$NE107_LABEL_IDENT_MORESTATUS";
+		public static string	TEXTREF_IDENT_STATOFFLINE		= "$NE107_LABEL_IDENT_STATOFFLINE";
+		public static string	TEXTREF_IDENT_STATREADING		= "$NE107_LABEL_IDENT_STATREADING";
+		public static string	TEXTREF_IDENT_STATFAILED		= "$NE107_LABEL_IDENT_STATFAILED";
+		public static string	TEXTREF_IDENT_DEVICEOK			= "$NE107_LABEL_IDENT_DEVICEOK";
+		public static string	TEXTREF_IDENT_DISABLED			= "$NE107_LABEL_IDENT_DISABLED";
+		public static string	TEXTREF_IDENT_BLOCKUPDATE		= "$NE107_LABEL_IDENT_UPDATEBLOCKED";
+		public static string	TEXTREF_IDENT_INACTIVE			= "$NE107_LABEL_IDENT_INACTIVE";
+		public static string	TEXTREF_IDENT_MEASUREMENT		= "$NE107_LABEL_IDENT_MEASUREMENT";
+
+		public static string	TEXTREF_LANGID							= "$NE107_LANG_ID";
+
+		public const int CATEGORY_WIDTH	= 30;
+		public const int CATEGORY_DISPLACEMENT = 1;
+	}
+}

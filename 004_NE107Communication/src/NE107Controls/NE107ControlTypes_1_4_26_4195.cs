@@ -1,0 +1,5 @@
+namespace NE107Controls
+{
+	public delegate void AlignGroupMapRowsEventHandler();
+	public delegate void CategoryButtonsClickedEventHandler();
+}

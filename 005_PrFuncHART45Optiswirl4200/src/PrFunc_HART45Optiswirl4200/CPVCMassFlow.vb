@@ -1,0 +1,102 @@
+Option Explicit On 
+Option Strict On
+
+Namespace PrFunc_HART45Optiswirl4200
+''' <summary>
+''' Mass flow trend panel. It has no validity check and no "not available" label, so it always
+''' plots. Next/previous navigation comes unchanged from CPVCVolumeFlowTrend.
+''' </summary>
+Public Class CPVCMassFlow
+    Inherits CPVCVolumeFlowTrend
+
+    Private Const NAME_MASS_FLOW As String = "Trend.MassFlow"
+
+    Protected Overrides Sub MyInitialize()
+        m_ControlName = "Mass flow"
+
+        Dim arrInfo(0) As CommonCtrls.CTrendCurve.TrendInfo
+
+        arrInfo(0) = New CommonCtrls.CTrendCurve.TrendInfo
+        arrInfo(0).Name = m_ControlName
+        arrInfo(0).Color = Color.Black
+        ' This unit is only the initial setting. Each plotted sample replaces the unit text with
+        ' the unit from its own unit code.
+        arrInfo(0).Unit = "kg/h"
+
+        m_TrendCtrl = New CommonCtrls.CTrendCurve(arrInfo)
+        Controls.Add(m_TrendCtrl)
+        m_TrendCtrl.Dock = DockStyle.Fill
+        m_TrendCtrl.UnitText = "none"
+        m_TrendCtrl.YAxisText = "[UNIT]"
+    End Sub
+
+    Public Overrides ReadOnly Property ConfigControl() As System.Windows.Forms.UserControl
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property ConfigControlName() As String
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public Overrides Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator)
+        m_ControlName = a_Translator.GetEntry(NAME_MASS_FLOW)
+
+        m_TrendCtrl.YAxisText = "[UNIT]"
+        m_TrendCtrl.SetTrendNames(New String() {m_ControlName})
+    End Sub
+
+    Public Overrides Sub UpdateRecordingData()
+        ' In recording mode the position cursor is cleared before the newest value is appended.
+        m_TrendCtrl.ResetPositionCursor()
+
+        If m_StorageManager.GetLatestData() IsNot Nothing Then
+            Dim data As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
+
+            m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.MassFlowValue})
+            m_TrendCtrl.AutoScale()
+
+            m_TrendCtrl.UnitText = GetUnitText(data.MeasurementValues.MassFlowUnitCode)
+            m_TrendCtrl.YAxisText = "[UNIT]"
+        End If
+
+        ' The scrollbar moves to the end even when there is no sample yet.
+        m_TrendCtrl.SetScrollbarToLastValue()
+    End Sub
+
+    Public Overrides Sub UpdateToSpecialData()
+        If m_StorageManager.GetCurrentIndex() = -1 Then
+            m_TrendCtrl.Clear()
+        Else
+            ' Chart point n is taken to be storage index n. Only indices from Count up to the
+            ' latest index are appended. Empty storage entries are skipped.
+            If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
+                For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                    If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
+                        Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
+
+                        m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.MassFlowValue})
+                        m_TrendCtrl.AutoScale()
+
+                        m_TrendCtrl.UnitText = GetUnitText(data.MeasurementValues.MassFlowUnitCode)
+                        m_TrendCtrl.YAxisText = "[UNIT]"
+                    End If
+                Next i
+            End If
+
+            ' The cursor follows the selected storage index.
+            m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
+        End If
+
+    End Sub
+
+    Public Overrides ReadOnly Property ShowYourselfAtBeginning() As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+End Class
+End Namespace
