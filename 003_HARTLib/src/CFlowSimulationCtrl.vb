@@ -7,7 +7,7 @@ Partial Friend Class CFlowSimulationCtrl
 
 #Region "Variables"
     Private WithEvents m_Parent As CFlowSimulation
-    Private m_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment
+    Private m_env As IKS.DTM.PrivateFunctions.IAppEnvironment
     Private m_UpperTransducerLimit As Double = 0.1
     Private m_LowerTransducerLimit As Double = -0.1
     Private m_UnitCode As Integer = 0
@@ -35,7 +35,7 @@ Partial Friend Class CFlowSimulationCtrl
         ' Fügen Sie die Initialisierung nach dem InitializeComponent()-Aufruf hinzu.
 
     End Sub
-    Public Sub New(ByVal a_Parent As CFlowSimulation, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_Parent As CFlowSimulation, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
         ' Dieser Aufruf ist für den Windows Form-Designer erforderlich.
         InitializeComponent()
 

@@ -1,4 +1,4 @@
-Imports MIDETRA.DTM
+Imports IKS.DTM
 
 Partial Friend Class CGenericSimulation
 

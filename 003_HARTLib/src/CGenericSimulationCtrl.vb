@@ -1,5 +1,5 @@
 Imports JALDETO.GUI
-Imports MIDETRA.DTM
+Imports IKS.DTM
 Imports HARTLib.HART7
 
 Partial Friend Class CGenericSimulationCtrl

@@ -3,7 +3,7 @@ Option Strict On
 
 Imports System.Globalization
 Imports System.Reflection
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports JALDETO.GUI
 Imports JALDETO.GUI.Controls
 

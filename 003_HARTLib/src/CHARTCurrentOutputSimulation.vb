@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports JALDETO.GUI.Controls
 Imports JALDETO.GUI
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 ''' <summary>
 ''' Step panel driven by State: 0 is the welcome step, 1 shows only step text, 2 enters simulation
@@ -297,7 +297,7 @@ Friend Class CHARTCurrentOutputSimulation
     ''' <param name="a_args">The details of the failed communication item.</param>
     ''' <remarks>This method is automatically called any time an error occurs in the communication 
     ''' (as registered in the IEC procedures, this exclude the communication errors starting with E_).</remarks>
-    Protected Overridable Sub CHARTCurrentOutputSimulation_CommTransactionsFinishedWithError(ByVal a_args As MIDETRA.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Protected Overridable Sub CHARTCurrentOutputSimulation_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
 
         ' Only the first response code byte is checked. Codes 7, 11 and 16 get their own texts,
         ' and any other code gets the generic text with the item and code filled in.

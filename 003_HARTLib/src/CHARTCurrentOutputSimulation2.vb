@@ -298,7 +298,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
     ''' <item>2007-08-21: added</item>
     ''' </list>
     ''' </remarks>
-    Public Sub New(ByVal a_args As MIDETRA.DTM.PrivateFunctions.IFunctionArgument(), ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args As IKS.DTM.PrivateFunctions.IFunctionArgument(), ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         ' MyInitialize reads FunctionArguments, the translator and the designer controls, so it
         ' must run after both the base constructor and InitializeComponent.
@@ -443,7 +443,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = a_Value
 
         'Open communications
-        Me.ICommunication.openConnection(MIDETRA.DTM.PrivateFunctions.TValidateType.ValidateByEnter)
+        Me.ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.ValidateByEnter)
 
         'write to device
         WriteToDevice(Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
@@ -880,7 +880,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
     ''' <item>2007-08-21: added</item>
     ''' </list>
     ''' </remarks>
-    Private Sub CCurrentOutputSimulation_CommTransactionsFinishedWithError(ByVal a_args As MIDETRA.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Private Sub CCurrentOutputSimulation_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
 
         Dim text As String = ""
         Dim caption As String = Me.Translator.GetEntry(NAME_CAPTION_SIMULATION)

@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports JALDETO.GUI
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 ''' <summary>
 ''' Runs the device side of the simulation panel as a state machine. Each operation has a _Begin
@@ -67,7 +67,7 @@ Friend Class CSimulationBaseComm
     ''' when a start or stop write succeeds.
     ''' </summary>
     Private m_SimulationActive As Boolean = False ' Flag for active simulation
-    Private m_Communication As MIDETRA.DTM.PrivateFunctions.ICommunication = Nothing
+    Private m_Communication As IKS.DTM.PrivateFunctions.ICommunication = Nothing
     ''' <summary>
     ''' True while the connection opened for a simulation start is held. Cleared only by a
     ''' successful stop.
@@ -92,8 +92,8 @@ Friend Class CSimulationBaseComm
     End Sub
 
 #Region "constructor"
-    Public Sub New(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, _
-                   ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, _
+                   ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         MyBase.New(a_args, a_env)
 
@@ -138,8 +138,8 @@ Friend Class CSimulationBaseComm
     ''' ReadDeviceVariableInfo_End.
     ''' </summary>
     Private Sub ReadDeviceVariableInfo_Begin()
-        Dim FctArgs(0) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Dim ValueArgs(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim FctArgs(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Dim ValueArgs(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
 
         FctArgs(0) = FunctionArguments(PARAM_DEVICE_VARIABLE)
 
@@ -205,9 +205,9 @@ Friend Class CSimulationBaseComm
     ''' FunctionArguments objects, so the values set here overwrite theirs.
     ''' </summary>
     Private Function GetSimulationParams(ByVal a_SimulationValue As Double, _
-                                         ByVal a_SimulationEnabled As Boolean) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument()
+                                         ByVal a_SimulationEnabled As Boolean) As IKS.DTM.PrivateFunctions.IFunctionArgument()
 
-        Dim FctArgs(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim FctArgs(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
 
         FctArgs(0) = Me.FunctionArguments(PARAM_DEVICE_VARIABLE)
         FctArgs(1) = Me.FunctionArguments(PARAM_DEVICE_VARIABLE_CMD_CODE)
@@ -238,7 +238,7 @@ Friend Class CSimulationBaseComm
     ''' </summary>
     Private Sub SetSimulation_Begin(ByVal a_Value As Double)
 
-        Dim FctArgs() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim FctArgs() As IKS.DTM.PrivateFunctions.IFunctionArgument
 
         ' Prepare the function arguments 
         FctArgs = GetSimulationParams(a_Value, True)
@@ -271,7 +271,7 @@ Friend Class CSimulationBaseComm
     ''' </summary>
     Private Sub StopSimulation_Begin()
 
-        Dim FctArgs() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim FctArgs() As IKS.DTM.PrivateFunctions.IFunctionArgument
 
         ' Prepare the function arguments 
         FctArgs = GetSimulationParams(0.0#, False)
@@ -469,7 +469,7 @@ Friend Class CSimulationBaseComm
     ''' The error is saved before the _End call because _End raises StateChanged, whose handler
     ''' fetches it through GetLastError.
     ''' </summary>
-    Private Sub CSimulationBase_CommTransactionsFinishedWithError(ByVal a_args As MIDETRA.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
+    Private Sub CSimulationBase_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
         ' communication to the device fails
         ' save the error information
 

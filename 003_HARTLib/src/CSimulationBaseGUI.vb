@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports JALDETO.GUI
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 ''' <summary>
 ''' Adds the headline, the start/stop button and the status label to the device logic. The button
@@ -46,8 +46,8 @@ Friend Class CSimulationBaseGUI
         InitializeComponent()
     End Sub
 
-    Public Sub New(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, _
-                   ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, _
+                   ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         MyBase.New(a_args, a_env)
 

@@ -1,4 +1,4 @@
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 Public Class CTotSimulationCtrl
 

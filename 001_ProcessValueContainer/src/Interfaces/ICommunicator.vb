@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports JALDETO.GUI
 
 Namespace Interfaces

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports System.Reflection
 Imports JALDETO.GUI
 
@@ -18,7 +18,7 @@ Public Class Methods
 
 #Region "Current Output Simulation  "
 
-    Public Shared Function HARTCurrentOutputSimulation(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTCurrentOutputSimulation(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Current output simulation screen. The control is CHARTCurrentOutputSimulation2, not
             ' the base class the calibration wizard inherits from.
@@ -38,7 +38,7 @@ Public Class Methods
 
 #Region "Current Output Calibration"
 
-    Public Shared Function HARTCurrentOutputCalibration(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTCurrentOutputCalibration(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' The calibration wizard expects exactly five arguments, or at least seven when a
             ' custom translator key and dictionary file are passed.
@@ -55,7 +55,7 @@ Public Class Methods
 #End Region
 
 #End Region
-    Public Shared Function HARTDiagnosis(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTDiagnosis(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Diagnosis screen. Construction errors are reported the same way as for the other
             ' factories.
@@ -70,7 +70,7 @@ Public Class Methods
         End Try
     End Function
 
-    Public Shared Function HARTDiagnosisOverview(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTDiagnosisOverview(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Diagnosis overview screen, built from the same arguments and environment.
             Return New CDiagnosisOverview(a_args, a_env)
@@ -108,7 +108,7 @@ Public Class Methods
 
 #Region "Flow Simulation   -------------------------------------------------------------------------------------------------------------------------------------------------------------"
 
-    Public Shared Function HARTFlowSimulation(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTFlowSimulation(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Flow simulation screen.
             Return New CFlowSimulation(a_args, a_env)
@@ -125,7 +125,7 @@ Public Class Methods
 
 #Region "Temperature Simulation   -------------------------------------------------------------------------------------------------------------------------------------------------------------"
 
-    Public Shared Function HARTTemperatureSimulation(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTTemperatureSimulation(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Temperature simulation screen.
             Return New CTempSimulation(a_args, a_env)
@@ -140,7 +140,7 @@ Public Class Methods
     End Function
 #End Region
 
-    Public Shared Function HARTGenericSimulation(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTGenericSimulation(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         Try
             ' Generic simulation screen, used for values without a dedicated simulation control.
             Return New CGenericSimulation(a_args, a_env)
@@ -154,7 +154,7 @@ Public Class Methods
         End Try
     End Function
 
-    Public Shared Function HARTTotSimulation(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As MIDETRA.DTM.PrivateFunctions.IExternGUIControl
+    Public Shared Function HARTTotSimulation(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As IKS.DTM.PrivateFunctions.IExternGUIControl
         'totalizer
         Try
             ' Totalizer simulation screen. Like every factory here, it returns Nothing instead of

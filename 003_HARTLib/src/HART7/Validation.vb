@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports System.Globalization
 
 Namespace HART7

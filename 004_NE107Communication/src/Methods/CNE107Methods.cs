@@ -1,6 +1,6 @@
 namespace Methods
 {
-	using MIDETRA.DTM.PrivateFunctions;
+	using IKS.DTM.PrivateFunctions;
 	using System.Windows.Forms;
 	using System.Reflection;
 	using System;

@@ -6,7 +6,7 @@ using System.Reflection;
 
 using JALDETO.GUI;
 using DTM_LIB;
-using MIDETRA.DTM.PrivateFunctions;
+using IKS.DTM.PrivateFunctions;
 
 namespace NE107Communication
 {

@@ -8,7 +8,7 @@ using System.Windows.Forms;
 using C1.Win.C1FlexGrid;
 using System.IO;
 using JALDETO.GUI;
-using MIDETRA.DTM.PrivateFunctions;
+using IKS.DTM.PrivateFunctions;
 
 namespace NE107Controls
 {

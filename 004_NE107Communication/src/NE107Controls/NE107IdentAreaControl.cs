@@ -9,7 +9,7 @@ using System.Collections.Generic;
 using Language;
 using JALDETO.GUI;
 using DTM_LIB;
-using MIDETRA.DTM.PrivateFunctions;
+using IKS.DTM.PrivateFunctions;
 using NE107Communication;
 
 namespace NE107Controls

@@ -7,7 +7,7 @@ namespace NE107Controls
 	using System.Windows.Forms;
 	using Language;
 	using NE107Info;
-	using MIDETRA.DTM.PrivateFunctions;
+	using IKS.DTM.PrivateFunctions;
 
 	public class NE107MappingControl : JALDETO.GUI.CJaldetoAuxPrivateGUIComm
 	{

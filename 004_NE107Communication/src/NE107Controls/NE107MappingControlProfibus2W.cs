@@ -1,5 +1,5 @@
 using System;
-using MIDETRA.DTM.PrivateFunctions;
+using IKS.DTM.PrivateFunctions;
 
 namespace NE107Controls
 {

@@ -1,6 +1,6 @@
 Imports JALDETO.GUI
 Imports JALDETO.GUI.Controls
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 Namespace PrFunc_HART45Optiswirl4200
 <CLSCompliant(False)> Partial Public Class MixedGasFractionFunction

@@ -17,7 +17,7 @@ Partial Public Class TotalizerFunctions
         InitializeComponent()
     End Sub
 
-    Public Sub New(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
         MyBase.New(a_args, a_env)
         InitializeComponent()
 
@@ -76,11 +76,11 @@ Partial Public Class TotalizerFunctions
 #Region "Type Declaration"
 
     Private Structure ArgData
-        Public functionLabelText As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Public functionLabelText As IKS.DTM.PrivateFunctions.IFunctionArgument
         Public functionLabel As Label
         Public functionTextBox As TextBoxDouble
         Public functionUnitLabel As Label
-        Public buttonText As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Public buttonText As IKS.DTM.PrivateFunctions.IFunctionArgument
         Public button As Button
         Public functionScope As Integer
         Public functionCode As Integer
@@ -89,26 +89,26 @@ Partial Public Class TotalizerFunctions
     Private Structure ArgHeader
         Public headerLength As Integer
         Public typeOfTotalizer As String
-        Public headLineRead As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionScope As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionChannel As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionCode As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionStep As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionState As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public functionTime As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public unit1 As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public unit2 As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public unit3 As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public startValueUnitClassAndCode As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public startValue As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public measurementSelection As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-        Public dummyParameter As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Public headLineRead As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionScope As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionChannel As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionCode As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionStep As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionState As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public functionTime As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public unit1 As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public unit2 As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public unit3 As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public startValueUnitClassAndCode As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public startValue As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public measurementSelection As IKS.DTM.PrivateFunctions.IFunctionArgument
+        Public dummyParameter As IKS.DTM.PrivateFunctions.IFunctionArgument
         Public NumberOfDataEachButton As Integer
     End Structure
 
     Private Structure LabelWithUnitParameter
         Public a_label As Label
-        Public a_Parameter As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Public a_Parameter As IKS.DTM.PrivateFunctions.IFunctionArgument
     End Structure
 
 #End Region
@@ -421,11 +421,11 @@ Partial Public Class TotalizerFunctions
         MyBase.OnUnlockClosing()
     End Sub
 
-    Private Sub ReadInitialValues(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument)
+    Private Sub ReadInitialValues(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument)
 
         ' These indexes must match the header layout in InitializeParameter: 14 is the measurement
         ' selection, 13 the start value and 9 to 11 the units.
-        Dim Args(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim Args(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
         Args(0) = a_args(14)
         Args(1) = a_args(13)
         Args(2) = a_args(9)
@@ -482,7 +482,7 @@ Partial Public Class TotalizerFunctions
         ' value unit is recomputed before writing.
         calculateSpecialUnitDependencies()
 
-        Dim Arg(0) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim Arg(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
         Arg(0) = m_Header.startValue
         WriteToDevice(Arg)
 
@@ -499,7 +499,7 @@ Partial Public Class TotalizerFunctions
 
         m_Header.functionStep.IntValue = 1
 
-        Dim Args(3) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+        Dim Args(3) As IKS.DTM.PrivateFunctions.IFunctionArgument
         Args(0) = m_Header.functionScope
         Args(1) = m_Header.functionChannel
         Args(2) = m_Header.functionCode
@@ -564,7 +564,7 @@ Partial Public Class TotalizerFunctions
 
     End Sub
 
-    Private Sub UserControlLoop_CommTransactionsFinishedWithError_S(ByVal a_args As MIDETRA.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError_S
+    Private Sub UserControlLoop_CommTransactionsFinishedWithError_S(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError_S
         SetStateToInitial()
     End Sub
 
