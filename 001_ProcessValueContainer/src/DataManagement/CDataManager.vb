@@ -568,9 +568,9 @@ Public Class CDataManager
 
 #Region "Events"
 
-    Friend Event ErrorOccured As IDataManagerInternal.ErrorOccuredEventHandler
-    Friend Event DataLoadedFromFile As IDataManagerInternal.DataLoadedFromFileEventHandler
-    Friend Event DataSetChangedByRemovingDataSynchron As IDataManagerInternal.DataSetChangedByRemovingDataSynchronEventHandler
+    Friend Event ErrorOccured As IDataManagerInternal.ErrorOccuredEventHandler Implements IDataManagerInternal.ErrorOccured
+    Friend Event DataLoadedFromFile As IDataManagerInternal.DataLoadedFromFileEventHandler Implements IDataManagerInternal.DataLoadedFromFile
+    Friend Event DataSetChangedByRemovingDataSynchron As IDataManagerInternal.DataSetChangedByRemovingDataSynchronEventHandler Implements IDataManagerInternal.DataSetChangedByRemovingDataSynchron
 
 #End Region
 
