@@ -29,8 +29,9 @@ Namespace CProcessValueContainerMainWindow
         Private m_MaxRetries As Integer = -1
         Private m_ErrorCount As Integer
         Private WithEvents m_Record, m_Previous, m_Next, m_GoTo, m_Load, m_Save As ToolStripButton
-        Private ReadOnly m_RecordNo As New ToolStripTextBox With {.Width = 50}
+        Private ReadOnly m_RecordNo As New ToolStripTextBox With {.AutoSize = False, .Width = 50, .BorderStyle = BorderStyle.FixedSingle}
         Private ReadOnly m_LatestNo As New ToolStripLabel
+        Private WithEvents m_TrendPanel As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
 
         ''' <summary>The DTM function that opens the container.</summary>
         Public Shared Function Start(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
@@ -69,9 +70,8 @@ Namespace CProcessValueContainerMainWindow
             Dim view As New ToolStripDropDownButton("View", My.Resources.Button7)
             bar.Items.AddRange(New ToolStripItem() {m_Record, New ToolStripSeparator, m_Previous, m_Next, m_RecordNo, m_LatestNo, m_GoTo, New ToolStripSeparator, m_Load, m_Save, New ToolStripSeparator, view})
 
-            Dim trendPanel As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
             Dim configPanel As New Panel With {.Dock = DockStyle.Left, .Width = 230, .AutoScroll = True}
-            Controls.Add(trendPanel)
+            Controls.Add(m_TrendPanel)
             Controls.Add(configPanel)
             Controls.Add(bar)
 
@@ -81,8 +81,7 @@ Namespace CProcessValueContainerMainWindow
                 trend.SetStorageManager(m_DataManager)
                 trend.SetLanguage(Translator)
                 Dim ctrl As Control = CType(trend, Control)
-                ctrl.Height = 220
-                AddOnTop(trendPanel, ctrl)
+                AddOnTop(m_TrendPanel, ctrl)
                 ctrl.Visible = trend.ShowYourselfAtBeginning
                 Dim item As New ToolStripMenuItem(trend.ControlName) With {.CheckOnClick = True, .Checked = ctrl.Visible}
                 AddHandler item.CheckedChanged, AddressOf MenuItem_CheckedChanged
@@ -126,6 +125,15 @@ Namespace CProcessValueContainerMainWindow
             For Each pair As CContainerToolStripItemGroupAndTrendControl In m_MenuItems
                 If pair.m_ToolStripGroup Is sender Then CType(pair.m_MyTrendControl, Control).Visible = pair.m_ToolStripGroup.Checked
             Next
+            ArrangeTrends()
+        End Sub
+
+        ''' <summary>The trends shown share the height of the window, each at least 150 high.</summary>
+        Private Sub ArrangeTrends() Handles m_TrendPanel.Resize
+            Dim shown As Integer = m_MenuItems.Where(Function(p) p.m_ToolStripGroup.Checked).Count()
+            For Each pair As CContainerToolStripItemGroupAndTrendControl In m_MenuItems
+                CType(pair.m_MyTrendControl, Control).Height = Math.Max(150, m_TrendPanel.ClientSize.Height \ Math.Max(1, shown))
+            Next
         End Sub
 
         ''' <summary>Called by the communication control: the recording interval in ms (1 = as fast as possible).</summary>
@@ -137,6 +145,13 @@ Namespace CProcessValueContainerMainWindow
         Public Sub SetMaxCommunicationRetries(ByVal a_Retries As Integer)
             m_MaxRetries = a_Retries
         End Sub
+
+        ''' <summary>The records.</summary>
+        Public ReadOnly Property Records() As IDataManager
+            Get
+                Return m_DataManager
+            End Get
+        End Property
 
         ''' <summary>The messages in the error list.</summary>
         Public ReadOnly Property ErrorMessages() As ListBox.ObjectCollection
