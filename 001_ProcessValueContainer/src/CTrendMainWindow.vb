@@ -31,7 +31,7 @@ Namespace CProcessValueContainerMainWindow
         Private WithEvents m_Record, m_Previous, m_Next, m_GoTo, m_Load, m_Save As ToolStripButton
         Private ReadOnly m_RecordNo As New ToolStripTextBox With {.AutoSize = False, .Width = 50, .BorderStyle = BorderStyle.FixedSingle}
         Private ReadOnly m_LatestNo As New ToolStripLabel
-        Private WithEvents m_TrendPanel As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
+        Private WithEvents m_TrendPanel As New Panel With {.Dock = DockStyle.Fill}
 
         ''' <summary>The DTM function that opens the container.</summary>
         Public Shared Function Start(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
@@ -128,11 +128,11 @@ Namespace CProcessValueContainerMainWindow
             ArrangeTrends()
         End Sub
 
-        ''' <summary>The trends shown share the height of the window, each at least 150 high.</summary>
+        ''' <summary>The trends shown share the height of the window.</summary>
         Private Sub ArrangeTrends() Handles m_TrendPanel.Resize
             Dim shown As Integer = m_MenuItems.Where(Function(p) p.m_ToolStripGroup.Checked).Count()
             For Each pair As CContainerToolStripItemGroupAndTrendControl In m_MenuItems
-                CType(pair.m_MyTrendControl, Control).Height = Math.Max(150, m_TrendPanel.ClientSize.Height \ Math.Max(1, shown))
+                CType(pair.m_MyTrendControl, Control).Height = m_TrendPanel.ClientSize.Height \ Math.Max(1, shown)
             Next
         End Sub
 
