@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-
 Namespace CProcessValueContainerMainWindow
 
     ''' <summary>
@@ -52,7 +49,7 @@ Namespace CProcessValueContainerMainWindow
             Next
             m_CommArgs = items.ToArray()
 
-            m_Folder = Path.Combine(Path.Combine(Path.GetTempPath(), "ProcessValueContainer"), Guid.NewGuid().ToString("N"))
+            m_Folder = IO.Path.Combine(IO.Path.Combine(IO.Path.GetTempPath(), "ProcessValueContainer"), Guid.NewGuid().ToString("N"))
             m_DataManager = New CDataManager(m_Folder, FILE_NAME, FILE_EXTENSION, a_env.PrivateDialogEnabled)
             For Each dictionary As String In m_Communicator.DictionaryNames
                 Translator.AddDictionaryFile(dictionary)
@@ -101,7 +98,7 @@ Namespace CProcessValueContainerMainWindow
 
         Private Function CreatePlugIn(ByVal a_TypeAndAssembly As String) As Object
             Dim parts() As String = a_TypeAndAssembly.Split(","c)
-            Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppEnvironment.AppPath, parts(1).Trim() & ".dll"))
+            Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(IO.Path.Combine(AppEnvironment.AppPath, parts(1).Trim() & ".dll"))
             Return Activator.CreateInstance(asm.GetType(parts(0).Trim(), True))
         End Function
 
