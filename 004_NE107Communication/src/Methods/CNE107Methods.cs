@@ -263,6 +263,11 @@ namespace Methods
 			}
 		}
 
+		public static void ShowExceptionMessage ( Exception a_ex , MethodBase a_methodBase )
+		{
+			ShowExceptionMessage(a_ex, a_methodBase, null);
+		}
+
 		public static void ShowExceptionMessage ( Exception a_ex , MethodBase a_methodBase , IAppEnvironment a_env )
 		{
 			string caption = "Exception occured in " + a_methodBase.ReflectedType.ToString() + "." + a_methodBase.Name;

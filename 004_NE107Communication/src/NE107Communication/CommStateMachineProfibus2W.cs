@@ -263,8 +263,8 @@ namespace NE107Communication
 
             for (int i = 0; i < 4; i++)
             {
-                completeStatusChars[((int)groupIndex * 4 + i) * 2] = groupStatus[i * 2];
-                completeStatusChars[((int)groupIndex * 4 + i) * 2 + 1] = groupStatus[i * 2 + 1];
+                completeStatusChars[((int)groupIndex * 4 + i) * 2] = groupStatus[(3 - i) * 2];
+                completeStatusChars[((int)groupIndex * 4 + i) * 2 + 1] = groupStatus[(3 - i) * 2 + 1];
             }
 
             string newCompleteStatusString = "";

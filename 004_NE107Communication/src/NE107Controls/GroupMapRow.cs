@@ -12,9 +12,6 @@ using IKS.DTM.PrivateFunctions;
 
 namespace NE107Controls
 {
-    public delegate void CategoryButtonsClickedEventHandler();
-    public delegate void AlignGroupMapRowsEventHandler();
-
     public class GroupMapRow : UserControl, IJaldetoCtrl
     {
         /// <summary>
@@ -142,8 +139,8 @@ namespace NE107Controls
             m_disableICategory = a_disableICategory;
 
             // load images
-            m_imagePlus = Image.FromFile(Path.Combine(a_env.AppPath, "Resources\\NE107_Plus.bmp"));
-            m_imageMinus = Image.FromFile(Path.Combine(a_env.AppPath, "Resources\\NE107_Minus.bmp"));
+            m_imagePlus = Image.FromFile(Path.Combine(a_env.AppPath, "Resources", "NE107_Plus.bmp"));
+            m_imageMinus = Image.FromFile(Path.Combine(a_env.AppPath, "Resources", "NE107_Minus.bmp"));
 
             // set state
             m_checkBox.Visible = false;

@@ -67,9 +67,9 @@ namespace NE107Controls
             m_detailsLabel.ForeColor = standardForeColor;
 
             // initialize ident area background images
-            string fileName = Path.Combine(m_appPath, "Resources\\NE107_Background.png");
+            string fileName = Path.Combine(m_appPath, "Resources", "NE107_Background.png");
             m_borderPictureBox.Image = Image.FromFile(fileName);
-            fileName = Path.Combine(m_appPath, "Resources\\NE107_Select.png");
+            fileName = Path.Combine(m_appPath, "Resources", "NE107_Select.png");
             m_selectPictureBox.Image = Image.FromFile(fileName);
 
             m_toolTip = new ToolTip();
@@ -103,7 +103,7 @@ namespace NE107Controls
 
         protected void ChangeTexts()
         {
-            string langId = Translator.Translate(m_translator, Constants.TEXTREF_LANGID);
+            string langId = Language.Translator.Translate(m_translator, Constants.TEXTREF_LANGID);
             if (m_lastLangId == langId)
                 // no need to translate
                 return;
@@ -113,7 +113,7 @@ namespace NE107Controls
             int id = 0;
             m_selectContextMenu = new ContextMenu();
             List<IFunctionArgument> MeasurementValues = csm.MeasurementValues;
-            MenuItem i = m_selectContextMenu.MenuItems.Add(Translator.Translate(m_translator, Constants.TEXTREF_IDENT_MEASUREMENT));
+            MenuItem i = m_selectContextMenu.MenuItems.Add(Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_MEASUREMENT));
             i.Tag = -1;
             i.Enabled = false;
             foreach (IFunctionArgument fa in MeasurementValues)
@@ -152,9 +152,9 @@ namespace NE107Controls
             if (a_blockCyclicUpdate)
             {
                 m_stateLabel.ForeColor = standardForeColor;
-                m_stateLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_BLOCKUPDATE);
+                m_stateLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_BLOCKUPDATE);
                 m_measurementValueLabel.Text = "";
-                m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources\\NE107_Inactive.png"));
+                m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources", "NE107_Inactive.png"));
                 offline = true;
             }
             else
@@ -165,22 +165,22 @@ namespace NE107Controls
                     case StatusState.OFFLINE:
                         if ((Flags & FLAG_COMM_ENABLED) != 0)
                         {
-                            m_stateLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_INACTIVE);
+                            m_stateLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_INACTIVE);
                             m_measurementValueLabel.Text = "";
                         }
                         else
                         {
-                            m_stateLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_DISABLED);
+                            m_stateLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_DISABLED);
                             m_measurementValueLabel.Text = " ";
                         }
                         showStatus = false;
                         offline = true;
                         break;
                     case StatusState.READING:
-                        m_measurementValueLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_STATREADING);
+                        m_measurementValueLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_STATREADING);
                         break;
                     case StatusState.FAILED:
-                        m_stateLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_INACTIVE);
+                        m_stateLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_INACTIVE);
                         m_measurementValueLabel.Text = "";
                         showStatus = false;
                         break;
@@ -222,8 +222,8 @@ namespace NE107Controls
                 {
                     deviceOK = false;
                     m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, cat.symbolName));
-                    m_categoryLabel.Text = Translator.Translate(m_translator, cat.labelRef);
-                    m_detailsLabel.Text = Translator.Translate(m_translator, firstGroup.labelRef);
+                    m_categoryLabel.Text = Language.Translator.Translate(m_translator, cat.labelRef);
+                    m_detailsLabel.Text = Language.Translator.Translate(m_translator, firstGroup.labelRef);
                 }
                 else
                 {
@@ -279,10 +279,10 @@ namespace NE107Controls
             {
                 if (deviceOK)
                 {
-                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources\\NE107_OK.bmp"));
+                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources", "NE107_OK.bmp"));
                     m_statusIcon.Visible = true;
                     m_borderPictureBox.Visible = true;
-                    m_stateLabel.Text = Translator.Translate(m_translator, Constants.TEXTREF_IDENT_DEVICEOK);
+                    m_stateLabel.Text = Language.Translator.Translate(m_translator, Constants.TEXTREF_IDENT_DEVICEOK);
                     m_stateLabel.Visible = true;
                     m_categoryLabel.Visible = false;
                     m_detailsLabel.Visible = false;
@@ -302,12 +302,12 @@ namespace NE107Controls
             {
                 if( a_statusState == NE107Communication.StatusState.FAILED )
                 {
-                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources\\NE107_Inactive.png"));
+                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources", "NE107_Inactive.png"));
                 }
 
                 if( a_statusState == NE107Communication.StatusState.OFFLINE )
                 {
-                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources\\NE107_Inactive.png"));
+                    m_statusIcon.Image = Image.FromFile(Path.Combine(m_appPath, "Resources", "NE107_Inactive.png"));
                 }
                 m_borderPictureBox.Visible = true;
                 m_categoryLabel.Visible = false;
