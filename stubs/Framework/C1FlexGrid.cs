@@ -180,7 +180,7 @@ namespace C1.Win.C1FlexGrid
                     e.Graphics.DrawRectangle(SystemPens.ControlDark, b);
                     object v = this[r, c];
                     if (r > 0 && IsCheckColumn(c) && v is bool)
-                        ControlPaint.DrawCheckBox(e.Graphics, b.X + (b.Width - 13) / 2, b.Y + (b.Height - 13) / 2, 13, 13, (bool)v ? ButtonState.Checked : ButtonState.Normal);
+                        CheckBoxRenderer.DrawCheckBox(e.Graphics, new Point(b.X + (b.Width - 13) / 2, b.Y + (b.Height - 13) / 2), (bool)v ? System.Windows.Forms.VisualStyles.CheckBoxState.CheckedNormal : System.Windows.Forms.VisualStyles.CheckBoxState.UncheckedNormal);
                     else if (v != null)
                         TextRenderer.DrawText(e.Graphics, v.ToString(), Font, b, ForeColor, TextFormatFlags.WordBreak | TextFormatFlags.Left);
                 }
