@@ -10,8 +10,8 @@ set +e
 MONO_IOMAP=all xvfb-run -a mono "$runner" out/*Tests.dll -noshadow -parallel none -appdomains denied 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
-total=$(grep -oE 'Total: [0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
-failed=$(grep -oE '(Failed|Errors): [0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
+total=$(grep -oE 'Total: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
+failed=$(grep -oE '(Failed|Errors): +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 echo "$((total - failed)) passed, $failed failed"
 [ "$total" -gt 0 ] || rc=1
 exit $rc
