@@ -388,7 +388,7 @@ Namespace PrFunc_HART45Optiswirl4200
             arguments(0) = m_CommunicationHeader.functionScope
             arguments(1) = m_CommunicationHeader.functionChannel
             arguments(2) = m_CommunicationHeader.functionCode
-            arguments(3) = m_CommunicationHeader.functionTime
+            arguments(3) = m_CommunicationHeader.functionStep
             arguments(4) = m_CommunicationHeader.functionState
             arguments(5) = m_CommunicationHeader.functionTime
 

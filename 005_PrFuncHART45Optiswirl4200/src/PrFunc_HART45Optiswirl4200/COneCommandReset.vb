@@ -187,6 +187,7 @@ Partial Public Class COneCommandReset
 
     Private Sub OnCommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         m_MyState = MyState.WaitingForUserInput
+        EnableButton()
     End Sub
 
     Private Sub OnCommTransactionsFinished() Handles MyBase.CommTransactionsFinished

@@ -200,6 +200,7 @@ Namespace PrFunc_HART45Optiswirl4200
             m_Progressbar.Visible = False
             m_MyState = MyState.Initial
             Button1PerformReset.Enabled = True
+            OnUnlockClosing()
             Return
         End Sub
 
