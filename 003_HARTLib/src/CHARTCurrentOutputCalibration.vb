@@ -171,6 +171,7 @@ Friend Class CHARTCurrentOutputCalibration
             TranslatorKey = Me.FunctionArguments(5).Value
         End If
 
+        Me.CJaldetoLabel1.TranslatorKey = NAME_CURRENT_OUTPUT_CALIBRATION_STEP & "0"
         Me.SetLanguage(Me.AppEnvironment.Language)
     End Sub
 

@@ -314,8 +314,8 @@ Friend Class CHARTCurrentOutputSimulation
             Case Else ' unknown error 
                 Dim response As String = Translator.GetEntry(NAME_MESSAGE_UNKNOWN_COMM_ERROR)
                 response = response.Replace(PLACEHOLDER_ITEM, a_args.Item)
-                response = response.Replace(PLACE_HOLDER_RESPONSE_CODE, a_args.ResponseCode(0).ToString)
                 response = response.Replace(PLACE_HOLDER_RESPONSE_CODE_TEXT, a_args.ResponseCodeText)
+                response = response.Replace(PLACE_HOLDER_RESPONSE_CODE, a_args.ResponseCode(0).ToString)
 
                 AppEnvironment.ShowMessage(response, _
                     Translator.GetEntry(NAME_CAPTION_UNKNOWN_COMM_ERROR), MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)

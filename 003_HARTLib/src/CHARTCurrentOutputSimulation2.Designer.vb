@@ -6,7 +6,7 @@ Partial Class CHARTCurrentOutputSimulation2
     Friend WithEvents lbl_CurrentMin As System.Windows.Forms.Label
     Friend WithEvents lbl_CurrentMax As System.Windows.Forms.Label
     Friend WithEvents lbl_Headline As System.Windows.Forms.Label
-    Friend WithEvents btn_StartStopSimulation As JALDETO.HART.CSimulationButton
+    Friend WithEvents btn_StartStopSimulation As CSimulationButton
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
@@ -33,7 +33,7 @@ Partial Class CHARTCurrentOutputSimulation2
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.Panel3 = New System.Windows.Forms.Panel
         Me.lbl_State = New System.Windows.Forms.Label
-        Me.btn_StartStopSimulation = New JALDETO.HART.CSimulationButton
+        Me.btn_StartStopSimulation = New CSimulationButton
         CType(Me.tbr_CurrentValue, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()

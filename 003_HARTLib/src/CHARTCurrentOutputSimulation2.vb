@@ -342,17 +342,17 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         btn_StartStopSimulation.Text = Me.Translator.GetEntry(NAME_BUTTON_START_SIMULATION)
 
         ' Init CurrentInput and current Output
-        tbr_CurrentValue.Minimum = CInt(Me.FunctionArguments.Item(PARAM_MIN_CURRENT).DoubleValue * 10)
+        tbr_CurrentValue.Minimum = CInt(Me.FunctionArguments(PARAM_MIN_CURRENT).DoubleValue * 10)
         ' Slider limits are in tenths of a milliampere, so 4.0 mA gives 40 and 20.0 mA gives 200.
         ' Minimum is set before Maximum.
-        tbr_CurrentValue.Maximum = CInt(Me.FunctionArguments.Item(PARAM_MAX_CURRENT).DoubleValue * 10)
+        tbr_CurrentValue.Maximum = CInt(Me.FunctionArguments(PARAM_MAX_CURRENT).DoubleValue * 10)
         ' This is set only after the range, so the starting value lies within the new limits.
-        SimulationValue = Me.FunctionArguments.Item(PARAM_MIN_CURRENT).DoubleValue
+        SimulationValue = Me.FunctionArguments(PARAM_MIN_CURRENT).DoubleValue
         m_PreviousCurrentValue = SimulationValue
 
         ' Set Min and Max Label Text
-        lbl_CurrentMin.Text = String.Concat(Me.FunctionArguments.Item(PARAM_MIN_CURRENT).Value, " mA")
-        lbl_CurrentMax.Text = String.Concat(Me.FunctionArguments.Item(PARAM_MAX_CURRENT).Value, " mA")
+        lbl_CurrentMin.Text = String.Concat(Me.FunctionArguments(PARAM_MIN_CURRENT).Value, " mA")
+        lbl_CurrentMax.Text = String.Concat(Me.FunctionArguments(PARAM_MAX_CURRENT).Value, " mA")
 
         '*************************************************************
         ' Get a default current Settings, set some parameters
@@ -366,15 +366,15 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         ctl_CurrentOutputSettings.ScaleMax = 100
 
         ' sync the CurrentOutput-Slider with the Settings on the Report
-        ctl_CurrentOutputSettings.CurrentMin = Me.FunctionArguments.Item(PARAM_MIN_CURRENT).DoubleValue
-        ctl_CurrentOutputSettings.CurrentMax = Me.FunctionArguments.Item(PARAM_MAX_CURRENT).DoubleValue
+        ctl_CurrentOutputSettings.CurrentMin = Me.FunctionArguments(PARAM_MIN_CURRENT).DoubleValue
+        ctl_CurrentOutputSettings.CurrentMax = Me.FunctionArguments(PARAM_MAX_CURRENT).DoubleValue
 
         ' init current
         ctl_CurrentOutputSettings.ActualCurrent = SimulationValue
 
         ctl_CurrentOutputSettings.ScaleLabelsVisible = False
         ' The error current marker is loaded now but stays hidden until the checkbox is checked.
-        ctl_CurrentOutputSettings.ErrorCurrent = Me.FunctionArguments.Item(PARAM_ERROR_CURRENT).DoubleValue
+        ctl_CurrentOutputSettings.ErrorCurrent = Me.FunctionArguments(PARAM_ERROR_CURRENT).DoubleValue
         ctl_CurrentOutputSettings.ErrorCurrentVisible = False
 
         'Assign a function to obtain Compass of Current Value
@@ -384,7 +384,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         SetNewState(eSimulationState.SimulationNotRunning)
 
         ' set Checkbox 'Simulate Error Current' Visibility
-        If (Me.FunctionArguments.Item(PARAM_ERROR_CURRENT).DoubleValue <> 0.0) Then
+        If (Me.FunctionArguments(PARAM_ERROR_CURRENT).DoubleValue <> 0.0) Then
             ' An error current argument of exactly 0.0 hides the checkbox; any other value shows
             ' it.
             Me.cbx_SimulateErrorCurrent.Visible = True
@@ -440,13 +440,13 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         ' Save value
         m_PreviousCurrentValue = a_Value
         'Set value
-        Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = a_Value
+        Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = a_Value
 
         'Open communications
         Me.ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.ValidateByEnter)
 
         'write to device
-        WriteToDevice(Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
+        WriteToDevice(Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
 
     End Sub
 
@@ -466,10 +466,10 @@ Partial Friend Class CHARTCurrentOutputSimulation2
         SetNewState(eSimulationState.LeaveSimulationMode)
 
         'Set value
-        Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = 0.0
+        Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = 0.0
 
         'write to device
-        WriteToDevice(Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
+        WriteToDevice(Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
 
     End Sub
 
@@ -492,9 +492,9 @@ Partial Friend Class CHARTCurrentOutputSimulation2
                 ' Save value
                 m_PreviousCurrentValue = a_Value
                 'Set value
-                Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = a_Value
+                Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE).DoubleValue = a_Value
                 'write to device
-                WriteToDevice(Me.FunctionArguments.Item(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
+                WriteToDevice(Me.FunctionArguments(PARAM_ENTER_EXIT_FIXED_CURRENT_MODE))
 
         End Select
 
@@ -521,7 +521,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
 
                 ' Every return to SimulationNotRunning resets the slider, the stored previous
                 ' value and the chart marker to the minimum current.
-                SimulationValue = Me.FunctionArguments.Item(PARAM_MIN_CURRENT).DoubleValue
+                SimulationValue = Me.FunctionArguments(PARAM_MIN_CURRENT).DoubleValue
                 m_PreviousCurrentValue = SimulationValue
                 ctl_CurrentOutputSettings.ActualCurrent = SimulationValue
 
@@ -773,7 +773,7 @@ Partial Friend Class CHARTCurrentOutputSimulation2
                 tbr_CurrentValue.Enabled = False
                 ' The error current is written directly instead of through the slider, because it
                 ' can lie below the slider minimum (3.6 mA against 4 mA in the designer defaults).
-                SetSimulationValue(Me.FunctionArguments.Item(PARAM_ERROR_CURRENT).DoubleValue)
+                SetSimulationValue(Me.FunctionArguments(PARAM_ERROR_CURRENT).DoubleValue)
 
                 ctl_CurrentOutputSettings.ActualCurrentVisible = False
                 ctl_CurrentOutputSettings.ErrorCurrentVisible = True

@@ -1,4 +1,4 @@
-Friend Class CSimulationButton
+Public Class CSimulationButton
 
     Private m_Text As String = "SimBtn"
     ''' <summary>
