@@ -309,7 +309,9 @@ namespace DtmMainLib.GUI
 
         private void OnUpdateData(object sender, EventArgs e)
         {
-            BeginInvoke(new MethodInvoker(() =>
+            // A control may ask while it is being opened, before this host has a window: post to the UI thread then.
+            Action<MethodInvoker> post = a => { if (IsHandleCreated) BeginInvoke(a); else System.Threading.SynchronizationContext.Current.Post(_ => a(), null); };
+            post(new MethodInvoker(() =>
             {
                 if (FunctionControl == null) return;
                 FunctionControl.UpdateDataFromExternalControl(m_args, m_env);
