@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CIOSimulation
-    Inherits PrFunc_HART45Optiswirl4200.CSimBaseGUI
+    Inherits Global.PrFunc_HART45Optiswirl4200.CSimBaseGUI
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

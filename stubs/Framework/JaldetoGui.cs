@@ -122,7 +122,7 @@ namespace JALDETO.GUI
         public virtual void OperationCompleted(AsyncOperationResult a_Result) { }
 
         /// <summary>Asks the host to take the argument values into the DTM's data.</summary>
-        protected void RaiseUpdateDataEvent()
+        protected internal void RaiseUpdateDataEvent()
         {
             var h = updateDataEvent;
             if (h != null) h(this, EventArgs.Empty);

@@ -29,7 +29,7 @@ Partial Class BuyableFeaturesFunction
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.LabelMeterTypeChangeResult = New System.Windows.Forms.Label
-        Me.TextBoxPassword1 = New JALDETO.GUI.TextBoxHex
+        Me.TextBoxPassword1 = New TextBoxHex
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.SuspendLayout()
@@ -164,7 +164,7 @@ Partial Class BuyableFeaturesFunction
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents LabelMeterTypeChangeResult As System.Windows.Forms.Label
-    Friend WithEvents TextBoxPassword1 As JALDETO.GUI.TextBoxHex
+    Friend WithEvents TextBoxPassword1 As TextBoxHex
 
 End Class
 End Namespace

@@ -190,7 +190,7 @@ Namespace PrFunc_HART45Optiswirl4200
         ''' </summary>
         Public Shared Function CheckElectronicRevision(ByVal a_args() As PrivateFunctions.IFunctionArgument, ByVal a_env As PrivateFunctions.IAppEnvironment) As Boolean
             Try
-                Return ElectronicRevision.CheckElectronicRevision(a_args, a_env)
+                Return ElectronicRevision.IsElectronicRevisionValid(a_args, a_env)
             Catch ex As Exception
                 Dim strFunctionName As String = System.Reflection.MethodBase.GetCurrentMethod.Name
                 Dim strError As String = ("Error: Check Electronic RevisionSource:  " + ex.Source + "Message: ") & ex.Message

@@ -155,7 +155,7 @@ Namespace PrFunc_HART45Optiswirl4200
 
                 ' Yes writes the stop values. No gives up with status 2 and leaves the running
                 ' function as it is.
-                Dim retval As DialogResult = Me.AppEnvironment.ShowMessage(stillRunningFunctionWarningText, , System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+                Dim retval As DialogResult = Me.AppEnvironment.ShowMessage(stillRunningFunctionWarningText, "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)
                 If retval = System.Windows.Forms.DialogResult.Yes Then
                     CreateCommunication_AbortRunningFunction()
                 End If

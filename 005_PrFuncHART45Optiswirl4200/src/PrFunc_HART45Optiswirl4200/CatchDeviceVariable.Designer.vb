@@ -50,11 +50,11 @@ Partial Class CatchDeviceVariable
         Me.ComboBoxSlotNumber = New System.Windows.Forms.ComboBox()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
-        Me.TextBoxDoubleShedTime = New JALDETO.GUI.TextBoxDouble()
-        Me.TextBoxIntegerDeviceID = New JALDETO.GUI.TextBoxInteger32()
-        Me.TextBoxIntegerDeviceType = New JALDETO.GUI.TextBoxInteger32()
-        Me.TextBoxHexDeviceID = New JALDETO.GUI.TextBoxHex()
-        Me.TextBoxHexDeviceType = New JALDETO.GUI.TextBoxHex()
+        Me.TextBoxDoubleShedTime = New TextBoxDouble()
+        Me.TextBoxIntegerDeviceID = New TextBoxInteger32()
+        Me.TextBoxIntegerDeviceType = New TextBoxInteger32()
+        Me.TextBoxHexDeviceID = New TextBoxHex()
+        Me.TextBoxHexDeviceType = New TextBoxHex()
         Me.Panel2.SuspendLayout()
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -293,7 +293,7 @@ Partial Class CatchDeviceVariable
     Friend WithEvents ComboBoxCaptureMode As System.Windows.Forms.ComboBox
     Friend WithEvents LabelCaptureMode As System.Windows.Forms.Label
     Friend WithEvents LabelDeviceType As System.Windows.Forms.Label
-    Friend WithEvents TextBoxHexDeviceType As JALDETO.GUI.TextBoxHex
+    Friend WithEvents TextBoxHexDeviceType As TextBoxHex
     Friend WithEvents LabelH1 As System.Windows.Forms.Label
     Friend WithEvents LabelDeviceID As System.Windows.Forms.Label
     Friend WithEvents LabelH2 As System.Windows.Forms.Label
@@ -302,10 +302,10 @@ Partial Class CatchDeviceVariable
     Friend WithEvents LabelSeconds As System.Windows.Forms.Label
     Friend WithEvents ComboBoxCaptureCommand As System.Windows.Forms.ComboBox
     Friend WithEvents LabelCaptureCommand As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoubleShedTime As JALDETO.GUI.TextBoxDouble
-    Friend WithEvents TextBoxIntegerDeviceType As JALDETO.GUI.TextBoxInteger32
-    Friend WithEvents TextBoxIntegerDeviceID As JALDETO.GUI.TextBoxInteger32
-    Friend WithEvents TextBoxHexDeviceID As JALDETO.GUI.TextBoxHex
+    Friend WithEvents TextBoxDoubleShedTime As TextBoxDouble
+    Friend WithEvents TextBoxIntegerDeviceType As TextBoxInteger32
+    Friend WithEvents TextBoxIntegerDeviceID As TextBoxInteger32
+    Friend WithEvents TextBoxHexDeviceID As TextBoxHex
     Friend WithEvents ComboBoxSlotNumber As System.Windows.Forms.ComboBox
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox

@@ -1,7 +1,7 @@
 Namespace PrFunc_HART45Optiswirl4200
     <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
     Partial Class ResetFunction
-        Inherits JALDETO.GUI.CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
+        Inherits CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
 
         'UserControl overrides dispose to clean up the component list.
         Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -11,7 +11,7 @@ Namespace PrFunc_HART45Optiswirl4200
     ''' disabled from the start of a run until SetStateToInitial runs again.
     ''' </summary>
     <CLSCompliant(False)> Public Class ResetFunction
-        Inherits JALDETO.GUI.CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
+        Inherits CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
 
 
         ''' <summary>

@@ -170,7 +170,7 @@ Namespace PrFunc_HART45Optiswirl4200
         ''' <summary>
         ''' AllowedClose is called before the measured values are allowed to close.
         ''' </summary>
-        Public Function Close() As Boolean
+        Public Function Close() As Boolean Implements IExternGUIControl.Close
             ' Returns False when the embedded control refuses to close.
             If m_JALDETOMeasuredValues.Close = False Then
                 m_env.ShowMessage(m_Translator.GetEntry("MSG_CannotCloseMVControl"), m_Translator.GetEntry("CAP_CannotCloseControl"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)

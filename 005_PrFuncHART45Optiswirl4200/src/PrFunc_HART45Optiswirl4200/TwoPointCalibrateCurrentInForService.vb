@@ -1,5 +1,4 @@
 Imports IKS.DTM.PrivateFunctions
-Imports IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs
 
 Namespace PrFunc_HART45Optiswirl4200
 Partial Public Class TwoPointCalibrateCurrentInForService
