@@ -24,7 +24,7 @@ Partial Class CSimBaseGUI
     Private Sub InitializeComponent()
         Me.lbl_Headline = New System.Windows.Forms.Label()
         Me.pnl_ActionArea = New System.Windows.Forms.Panel()
-        Me.btn_StartStop = New PrFunc_HART45Optiswirl4200.CSimulationButton()
+        Me.btn_StartStop = New CSimulationButton()
         Me.pnl_SimCtrlArea = New System.Windows.Forms.Panel()
         Me.lbl_Status = New System.Windows.Forms.Label()
         Me.pnl_ActionArea.SuspendLayout()

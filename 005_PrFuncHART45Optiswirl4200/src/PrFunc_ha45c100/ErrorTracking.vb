@@ -95,7 +95,7 @@ Public Class ErrorTracking
       Dim eventNumber As Integer = m_EventInformation.GetEventNumber(index)
       Dim groupNumber As Integer = m_EventInformation.GetEventGroupNumber(index)
       ' groupNumber must be a valid index into DetailedStatus.
-      Dim diagnosisWord As Int32 = a_ErrorData.DetailedStatus.Item(groupNumber)
+      Dim diagnosisWord As Int32 = a_ErrorData.DetailedStatus(groupNumber)
       Dim diagnosisWord_ByteArray() As Byte = Int32ToByteArray(diagnosisWord)
       ' Int32ToByteArray always yields little-endian bytes, so this reversal puts the most
       ' significant byte first. BitArray counts bit 0 as the lowest bit of the first byte, so
