@@ -150,27 +150,6 @@ namespace JALDETO.GUI
             m_next.Text = a_NewState >= NoOfSteps ? "Finish" : "Next >";
         }
     }
-
-    /// <summary>An argument handed on to a part of a dialog: the same value under the same item.</summary>
-    public class CMyFunctionArguments : IFunctionArgument
-    {
-        private readonly IFunctionArgument m_arg;
-        public CMyFunctionArguments() : this(new DtmMainLib.CFunctionArgument("", "")) { }
-        public CMyFunctionArguments(IFunctionArgument a_arg) { m_arg = a_arg; }
-        public string Name { get { return m_arg.Name; } }
-        public string ID { get { return m_arg.ID; } }
-        public string Unit { get { return m_arg.Unit; } }
-        public string Range { get { return m_arg.Range; } }
-        public string HelpID { get { return m_arg.HelpID; } }
-        public string CommunicationItem { get { return m_arg.CommunicationItem; } }
-        public string Value { get { return m_arg.Value; } set { m_arg.Value = value; } }
-        public string DisplayValue { get { return m_arg.DisplayValue; } }
-        public int IntValue { get { return m_arg.IntValue; } set { m_arg.IntValue = value; } }
-        public double DoubleValue { get { return m_arg.DoubleValue; } set { m_arg.DoubleValue = value; } }
-        public TParameterFlags ParameterFlags { get { return m_arg.ParameterFlags; } set { m_arg.ParameterFlags = value; } }
-        public TTreeItemFlags TreeItemFlags { get { return m_arg.TreeItemFlags; } set { m_arg.TreeItemFlags = value; } }
-        public string ErrorMessage { get { return m_arg.ErrorMessage; } set { m_arg.ErrorMessage = value; } }
-    }
 }
 
 namespace JALDETO.Methods

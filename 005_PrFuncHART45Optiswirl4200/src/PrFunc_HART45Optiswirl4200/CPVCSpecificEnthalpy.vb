@@ -5,7 +5,7 @@ Imports JALDETO.GUI
 
 Namespace PrFunc_HART45Optiswirl4200
 Partial Public Class CPVCSpecificEnthalpy
-    Inherits PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCNormVolumeFlow
+    Inherits Global.PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCNormVolumeFlow
 
 #Region " Component- Designer- generierter Code "
 

@@ -108,7 +108,7 @@ Public Class CPVCVolumeFlowTrend
         Return Me.AutoScrollMinSize
     End Function
 
-    Public ReadOnly Property GroupName() As String Implements ITrend.GroupName
+    Public ReadOnly Property GroupName() As String Implements ITrendControl.GroupName
         Get
             Return m_GroupName
         End Get
@@ -118,7 +118,7 @@ Public Class CPVCVolumeFlowTrend
     ''' m_ConfigCtrl is Nothing before SetStorageManager, so that call must come first. Translating
     ''' the shared panel relabels it for every control using it.
     ''' </summary>
-    Public Overridable Sub SetLanguage(ByVal a_Translator As CJaldetoPrivateGUITranslator) Implements ITrend.SetLanguage
+    Public Overridable Sub SetLanguage(ByVal a_Translator As CJaldetoPrivateGUITranslator) Implements ITrendControl.SetLanguage
 
         m_ControlName = a_Translator.GetEntry(NAME_VOLUME_FLOW)
 
@@ -166,7 +166,7 @@ Public Class CPVCVolumeFlowTrend
     ''' Live recording: only the newest record is appended, then the view scrolls to the end even if
     ''' no record exists yet.
     ''' </summary>
-    Public Overridable Sub UpdateRecordingData() Implements ITrend.UpdateRecordingData
+    Public Overridable Sub UpdateRecordingData() Implements ITrendControl.UpdateRecordingData
         m_TrendCtrl.ResetPositionCursor()
 
 		If Not m_StorageManager.GetLatestData Is Nothing Then
@@ -185,11 +185,11 @@ Public Class CPVCVolumeFlowTrend
     ''' <summary>
     ''' Next and previous only move the cursor; the points must already be loaded.
     ''' </summary>
-    Public Overridable Sub UpdateToNextData() Implements ITrend.UpdateToNextData
+    Public Overridable Sub UpdateToNextData() Implements ITrendControl.UpdateToNextData
         m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)
     End Sub
 
-    Public Overridable Sub UpdateToPreviousData() Implements ITrend.UpdateToPreviousData
+    Public Overridable Sub UpdateToPreviousData() Implements ITrendControl.UpdateToPreviousData
         m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)
     End Sub
 
@@ -197,7 +197,7 @@ Public Class CPVCVolumeFlowTrend
     ''' Index -1 clears the curve. Otherwise records missing from the curve are appended before the
     ''' cursor moves.
     ''' </summary>
-    Public Overridable Sub UpdateToSpecialData() Implements ITrend.UpdateToSpecialData
+    Public Overridable Sub UpdateToSpecialData() Implements ITrendControl.UpdateToSpecialData
 		If m_StorageManager.GetCurrentIndex() = -1 Then
 			m_TrendCtrl.Clear()
 		Else
