@@ -1,7 +1,7 @@
 Namespace PrFunc_HART45Optiswirl4200
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CPVCSpecificHeatCapacity
-    Inherits PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCSpecificEnthalpy
+    Inherits Global.PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCSpecificEnthalpy
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _

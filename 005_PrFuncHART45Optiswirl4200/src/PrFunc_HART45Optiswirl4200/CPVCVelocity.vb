@@ -5,7 +5,7 @@ Imports JALDETO.GUI
 
 Namespace PrFunc_HART45Optiswirl4200
 Partial Public Class CPVCVelocity
-    Inherits PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCVolumeFlowTrend
+    Inherits Global.PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCVolumeFlowTrend
 
 
 #Region " Component- Designer- generierter Code "

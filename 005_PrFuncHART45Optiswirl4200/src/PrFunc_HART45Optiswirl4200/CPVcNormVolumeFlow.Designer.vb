@@ -1,7 +1,7 @@
 Namespace PrFunc_HART45Optiswirl4200
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CPVCNormVolumeFlow
-    Inherits PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCVolumeFlowTrend
+    Inherits Global.PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCVolumeFlowTrend
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
