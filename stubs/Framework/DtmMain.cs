@@ -144,6 +144,7 @@ namespace DtmMainLib.DtmMain
                 p.Range = t.getItem("RANGE", i);
                 p.HelpID = t.getItem("HELP_ID", i);
                 p.CommunicationItem = t.getItem("COMM_ITEM", i);
+                p.ParameterFlags = (TParameterFlags)CFunctionArgument.ToInt(t.getItem("FLAGS", i));
                 m_parameters[p.Name] = p;
             }
         }
