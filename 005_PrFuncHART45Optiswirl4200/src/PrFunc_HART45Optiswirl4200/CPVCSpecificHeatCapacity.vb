@@ -5,7 +5,7 @@ Imports JALDETO.GUI
 
 Namespace PrFunc_HART45Optiswirl4200
 Partial Public Class CPVCSpecificHeatCapacity
-    Inherits PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCSpecificEnthalpy
+    Inherits Global.PrFunc_HART45Optiswirl4200.PrFunc_HART45Optiswirl4200.CPVCSpecificEnthalpy
 
 #Region " Component- Designer- generierter Code "
 
