@@ -32,7 +32,7 @@ namespace JALDETO.GUI.Controls
         private readonly TextBox m_value = new TextBox { TextAlign = HorizontalAlignment.Right };
         private readonly Label m_unit = new Label();
         private e_DataState m_state;
-        private int m_split1 = 150, m_split2 = 100;
+        private int m_split1 = 30, m_split2 = 0;
 
         public CParameterControl(e_ParamType a_type, IFunctionArgument a_arg, IAppEnvironment a_env, string a_step, string a_format)
         {
@@ -53,11 +53,13 @@ namespace JALDETO.GUI.Controls
             if (h != null) h(this);
         }
 
+        /// <summary>Splitter1Pos: the caption's share of the width in percent; Splitter2Pos: the status column's share of the rest.</summary>
         private void Arrange()
         {
-            m_caption.SetBounds(0, 3, m_split1, Height);
-            m_value.SetBounds(m_split1, 0, m_split2, Height);
-            m_unit.SetBounds(m_split1 + m_split2 + 4, 3, Math.Max(0, Width - m_split1 - m_split2 - 4), Height);
+            int caption = Width * m_split1 / 100, value = caption + (Width - caption) * m_split2 / 100;
+            m_caption.SetBounds(0, 3, caption, Height);
+            m_value.SetBounds(value, 0, 100, Height);
+            m_unit.SetBounds(value + 104, 3, Math.Max(0, Width - value - 104), Height);
         }
 
         public IFunctionArgument FuncArg { get; set; }
