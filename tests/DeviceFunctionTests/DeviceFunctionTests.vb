@@ -1,7 +1,5 @@
-Imports System.Reflection
 Imports Xunit
 Imports DtmMainLib
-Imports DtmMainLib.GUI
 Imports DeviceStandIn
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -15,8 +13,6 @@ Public Class DeviceFunctionTests
     Private ReadOnly Messages As New List(Of String)
     Private ReadOnly Writes As New List(Of String)
     Private Answer As DialogResult = DialogResult.Yes
-    Private Window As Form
-    Private Gui As CJaldetoActiveXInterface
 
     Private Shared ReadOnly Running As String() = {"FunctionScope=0", "FunctionChannel=250", "FunctionCode=5", "FunctionStep=1", "FunctionState=3", "FunctionTime=60"}
 
@@ -25,24 +21,12 @@ Public Class DeviceFunctionTests
                                           Messages.Add(text)
                                           Return If(buttons = MessageBoxButtons.YesNo, Answer, DialogResult.OK)
                                       End Function
+        CloseWindow()
         Messages.Clear()
         Writes.Clear()
-        StartDtm(online)
-        For Each s In sets : Frame.SetValue(s) : Next
+        StartDtm(online, sets)
         AddHandler Frame.Device.WriteAsyncEvent, Sub(e) Writes.Add(e.Item & "=" & CType(e, CItemEventArgs).Value)
     End Sub
-
-    ''' <summary>Opens a function in the DTM's GUI control, which sits in a shown window as in the frame.</summary>
-    Private Function Open(id As String) As Control
-        If Window IsNot Nothing Then Window.Dispose()
-        Window = New Form With {.Width = 700, .Height = 600}
-        Gui = Frame.CreateGuiControl()
-        Gui.Dock = DockStyle.Fill
-        Window.Controls.Add(Gui)
-        Window.Show()
-        Gui.OpenFunction(Frame.Dtm, id)
-        Return Gui.FunctionControl.ExternControl
-    End Function
 
     Private Shared Iterator Function All(root As Control) As IEnumerable(Of Control)
         For Each c As Control In root.Controls
@@ -51,7 +35,7 @@ Public Class DeviceFunctionTests
         Next
     End Function
 
-    Private Function Find(Of T As Control)(name As String) As T
+    Private Overloads Function Find(Of T As Control)(name As String) As T
         Return All(Gui).OfType(Of T)().First(Function(c) name Is Nothing OrElse c.Name = name)
     End Function
 
@@ -66,20 +50,19 @@ Public Class DeviceFunctionTests
 
     ''' <summary>A user's click on the simulation's image button.</summary>
     Private Sub ClickStartStop()
-        Dim image = All(Find(Of Control)("btn_StartStop")).OfType(Of PictureBox)().Single()
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(image, {EventArgs.Empty})
+        Click(All(Find(Of Control)("btn_StartStop")).OfType(Of PictureBox)().Single())
     End Sub
 
     ''' <summary>Starts the simulation and waits until its first values are on the device and it is ready again.</summary>
     Private Function StartSimulation(id As String, ParamArray values As String()) As Control
-        Dim dialog = Open(id)
+        Dim dialog = OpenInWindow(id)
         ClickStartStop()
         Assert.True(WaitFor(Function() dialog.Enabled AndAlso Dev("FunctionState") = "0" AndAlso values.All(Function(v) Writes.Contains(v))))
         Return dialog
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Window IsNot Nothing Then Window.Dispose()
+        CloseWindow()
         CAppEnvironment.MessageHook = Nothing
     End Sub
 
@@ -87,7 +70,7 @@ Public Class DeviceFunctionTests
     Public Sub P2_OneCommandResetWritesItsCommandAndItsButtonComesBackAlsoAfterAFailedWrite()
         Start(True)
         Frame.Device.SetValue("OneCommandReset", "0")
-        Open("OneCommandReset")
+        OpenInWindow("OneCommandReset")
         Dim button = Find(Of Button)("Button1PerformReset")
         button.PerformClick()
         Assert.False(button.Enabled)
@@ -102,7 +85,7 @@ Public Class DeviceFunctionTests
     <Fact>
     Public Sub P3_ResetFunctionRunsTheResetOnTheDeviceFunctionChannelAndLeavesItIdle()
         Start(True)
-        Open("ResetFunction")
+        OpenInWindow("ResetFunction")
         Dim button = Find(Of Button)("Button1PerformReset")
         button.PerformClick()
         Assert.True(WaitFor(Function() button.Enabled, 10000))
@@ -115,7 +98,7 @@ Public Class DeviceFunctionTests
     <Fact>
     Public Sub P4_TotalizersRunTheirFunctionsOnTheMeasurementSelectedAndPresetTheStartValue()
         Start(True, "PVC_EnergyTotMeas=6")
-        Open("TotalizerFunctions")
+        OpenInWindow("TotalizerFunctions")
         Dim buttons = All(Gui).OfType(Of Button)().ToList() ' reset, stop, start, preset
         Assert.True(WaitFor(Function() buttons(3).Enabled))
         Find(Of TextBox)(Nothing).Text = "123.5"
@@ -125,7 +108,7 @@ Public Class DeviceFunctionTests
         Assert.Equal("123.5", Dev("FlowTotStartValue"))
 
         Writes.Clear()
-        Open("TotalizerFunctionsEnergy")
+        OpenInWindow("TotalizerFunctionsEnergy")
         buttons = All(Gui).OfType(Of Button)().ToList()
         Assert.True(WaitFor(Function() buttons(0).Enabled))
         buttons(0).PerformClick()
@@ -137,7 +120,7 @@ Public Class DeviceFunctionTests
     ''' <summary>Walks the five steps: the low point (step 1 of the device function), the high point (step 2), the reset.</summary>
     Private Sub WalkCalibration(id As String, low As String, high As String, scopeChannelCode As String())
         Start(True)
-        Open(id)
+        OpenInWindow(id)
         Dim nextButton = Find(Of Button)("NextButton")
         nextButton.PerformClick()
         nextButton.PerformClick()
@@ -216,7 +199,7 @@ Public Class DeviceFunctionTests
     Public Sub ARunningDeviceFunctionIsStoppedOnlyAfterTheUserAgrees()
         Start(True, Running)
         Answer = DialogResult.No
-        Open("ResetFunction")
+        OpenInWindow("ResetFunction")
         Dim button = Find(Of Button)("Button1PerformReset")
         button.PerformClick()
         Assert.True(WaitFor(Function() button.Enabled))
@@ -230,7 +213,7 @@ Public Class DeviceFunctionTests
 
         Start(True, Running)
         Answer = DialogResult.No
-        Open("FrequencyOutputSimulation")
+        OpenInWindow("FrequencyOutputSimulation")
         ClickStartStop()
         Assert.True(WaitFor(Function() Messages.Count = 1))
         Assert.Equal("SimulationMsgAnotherMethodActive", Messages(0))
@@ -268,7 +251,7 @@ Public Class DeviceFunctionTests
     <Fact>
     Public Sub TheCalibrationWizardResetsTheDeviceFunctionWhenCancelled()
         Start(True)
-        Open("TwoPointCalibrateCurrentOutForService")
+        OpenInWindow("TwoPointCalibrateCurrentOutForService")
         Dim nextButton = Find(Of Button)("NextButton")
         nextButton.PerformClick()
         nextButton.PerformClick()
@@ -283,13 +266,13 @@ Public Class DeviceFunctionTests
     Public Sub OfflineTheDialogsSayTheDeviceIsNotConnectedAndTheSimulationsStayInactive()
         Start(False)
         For Each id In {"OneCommandReset", "TotalizerFunctions", "TwoPointCalibrateSensorForService", "TwoPointCalibrateCurrentOutForService", "TwoPointCalibrateCurrentInForService"}
-            Assert.False(Open(id).Enabled)
+            Assert.False(OpenInWindow(id).Enabled)
         Next
-        Open("ResetFunction")
+        OpenInWindow("ResetFunction")
         Find(Of Button)("Button1PerformReset").PerformClick()
         Assert.Equal(Enumerable.Repeat("msg_DeviceIsNotConnected", 6), Messages)
         For Each id In {"StatusOutputSimulation", "FrequencyOutputSimulation", "PulseOutputSimulation"}
-            Assert.False(Open(id).Enabled)
+            Assert.False(OpenInWindow(id).Enabled)
         Next
         Assert.Empty(Writes)
     End Sub

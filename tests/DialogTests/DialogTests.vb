@@ -20,7 +20,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P1_CurrentOutputSettingsShowTheDataModelsOutput()
         StartDtm(True, "CO_RangeMax=80", "CO_ErrorFunction=0")
-        Open("ViewCurrentOutputSettings")
+        OpenInWindow("ViewCurrentOutputSettings")
         Dim chart As Object = Ctl(Of Control)("CCurrentOutputSettings1")
         Assert.Equal(80.0, chart.RangeMax)
         Assert.Equal(22.0, chart.ErrorCurrent)
@@ -31,7 +31,7 @@ Public Class DialogTests
         StartDtm(True)
         Frame.Device.GetRule(Of CMeterTypeRule)().GrantNextUpgradeForTest()
         MessageAnswer = DialogResult.Yes
-        Open("BuyableFeaturesFunction")
+        OpenInWindow("BuyableFeaturesFunction")
         Assert.True(Ready("ButtonSetNewmeterType"))
         Combo("ComboBoxNewMeterType").SelectedIndex = 2
         Ctl(Of TextBox)("TextBoxPassword1").Text = "5A5A"
@@ -47,7 +47,7 @@ Public Class DialogTests
     <Fact> Public Sub P6_LoginWithTheDevicesPasswordRaisesTheUserLevel()
         StartDtm(True, "DevicePassword2=0x1234")
         MessageAnswer = DialogResult.Yes
-        Open("UserLevelLoginFunction")
+        OpenInWindow("UserLevelLoginFunction")
         Assert.True(Ready("ButtonSetNewUserLevel"))
         Settle()
         Combo("ComboBoxNewUserLevel").SelectedIndex = 2
@@ -62,7 +62,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P7_ChangePasswordOfTheCurrentLevel()
         StartDtm(True, "UserLevel=2", "DevicePassword2=0x1234")
-        Open("UserLevelChangePassword")
+        OpenInWindow("UserLevelChangePassword")
         Assert.True(Ready("ButtonChangePassword"))
         Assert.Equal(2, Combo("ComboBoxCurrentUserLevel").SelectedIndex)
         Ctl(Of TextBox)("TextBoxOldPassword1").Text = "1234"
@@ -75,7 +75,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P8_ResetCodeRestoresTheFactoryPasswords()
         StartDtm(True, "DeviceResetCode=0xABCD", "DeviceFactoryPassword2=0x1111", "DevicePassword2=0x2222")
-        Open("UserLevelResetPassword")
+        OpenInWindow("UserLevelResetPassword")
         Assert.True(Ready("ButtonResetPassword"))
         Ctl(Of TextBox)("TextBoxResetPassword1").Text = "ABCD"
         Ctl(Of Button)("ButtonResetPassword").PerformClick()
@@ -86,7 +86,7 @@ Public Class DialogTests
     <Fact> Public Sub P9_MeasuredValuesShowTheDevicesValuesOfThePresentDeviceVariables()
         StartDtm(True)
         Frame.Device.SetValue("StatusByte4", "7")
-        Open("ShowMeasuredValues")
+        OpenInWindow("ShowMeasuredValues")
         Dim list = All(Of ListView)().Single()
         Dim row = Function(name As String) list.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.Text = name)
         Assert.True(WaitFor(Function() row("MV_StatusByte4") IsNot Nothing AndAlso row("MV_StatusByte4").SubItems(1).Text = "7"))
@@ -98,7 +98,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P10_GasFractionsLoadedAndStored()
         StartDtm(True)
-        Open("MixedGasFractionFunction")
+        OpenInWindow("MixedGasFractionFunction")
         Ctl(Of Button)("ButtonLoad").PerformClick()
         Assert.True(WaitFor(Function() Ctl(Of Button)("ButtonStore").Visible))
         Dim boxes = Ctl(Of Control)("Panel3").Controls.OfType(Of JALDETO.GUI.Controls.CParameterControl)().Select(Function(c) c.Controls.OfType(Of TextBox)().Single()).ToList()
@@ -114,7 +114,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P14_CaptureSettingsLoadFromAndStoreToTheDevice()
         StartDtm(True, "CDV_CaptureMode=1", "CDV_CaptureCommand=3", "CDV_SlotNumber=2", "CDV_ExpDeviceType=42")
-        Open("CatchDeviceVariable")
+        OpenInWindow("CatchDeviceVariable")
         Assert.True(WaitFor(Function() Combo("ComboBoxCaptureMode").SelectedIndex = 1))
         Assert.Equal(2, Combo("ComboBoxCaptureCommand").SelectedIndex)
         Assert.Equal(1, Combo("ComboBoxSlotNumber").SelectedIndex)
@@ -131,7 +131,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P15_LockLevelReachesTheDeviceAndItsFlagsShow()
         StartDtm(True)
-        Open("LockDevice")
+        OpenInWindow("LockDevice")
         Settle()
         Combo("ComboBoxLockDevice").SelectedIndex = 2
         Ctl(Of Button)("ButtonPerformLock").PerformClick()
@@ -142,7 +142,7 @@ Public Class DialogTests
 
     <Fact> Public Sub P16_ClusterReportListsTheParametersOfTheReportedCluster()
         StartDtm(True, "ClusterCheck=2", "CC_PressureMax=25")
-        Open("ClusterChecks")
+        OpenInWindow("ClusterChecks")
         Dim list = Ctl(Of ListBox)("ListBoxParametersToCheck")
         Assert.True(WaitFor(Function() list.Items.Count = 3))
         Assert.Equal({"B1.4.1  CC_PressureMin", "B1.4.2  CC_PressureMax", "B1.3.2  CC_MassFlowMax"}, list.Items.Cast(Of String)())
@@ -157,7 +157,7 @@ Public Class DialogTests
         For Each id In Dialogs
             StartDtm(False)
             Messages.Clear()
-            Dim dialog = Open(id)
+            Dim dialog = OpenInWindow(id)
             Settle()
             If id = "ViewCurrentOutputSettings" OrElse id = "ShowMeasuredValues" Then Continue For
             Assert.Contains("msg_DeviceIsNotConnected", Messages)
@@ -168,7 +168,7 @@ Public Class DialogTests
     <Fact> Public Sub LockFlagSetOffersOnlyUnlock()
         For Each status In {0, 16, 1, 32}
             StartDtm(True, "LockStatus=" & status)
-            Open("LockDevice")
+            OpenInWindow("LockDevice")
             Settle()
             Assert.Equal(If(status = 16 OrElse status = 1, 1, 4), Combo("ComboBoxLockDevice").Items.Count)
         Next
@@ -176,7 +176,7 @@ Public Class DialogTests
 
     <Fact> Public Sub StoreShowsOnlyWhenTheGasFractionsAddUpTo100Percent()
         StartDtm(True)
-        Open("MixedGasFractionFunction")
+        OpenInWindow("MixedGasFractionFunction")
         Assert.False(Ctl(Of Button)("ButtonStore").Visible)
         Ctl(Of Button)("ButtonLoad").PerformClick()
         Assert.True(WaitFor(Function() Ctl(Of Button)("ButtonStore").Visible))
@@ -190,7 +190,7 @@ Public Class DialogTests
 
     <Fact> Public Sub CaptureCommandDecidesTheOfferedSlots()
         StartDtm(True, "CDV_CaptureMode=1")
-        Open("CatchDeviceVariable")
+        OpenInWindow("CatchDeviceVariable")
         Assert.True(WaitFor(Function() Combo("ComboBoxCaptureMode").SelectedIndex = 1))
         Dim slots As New List(Of Integer)
         For i = 0 To 4
@@ -202,7 +202,7 @@ Public Class DialogTests
 
     <Fact> Public Sub WrongPasswordsLeaveLevelAndPasswordsAsTheyWere()
         StartDtm(True, "DevicePassword2=0x1234", "DeviceResetCode=0xABCD")
-        Open("UserLevelLoginFunction")
+        OpenInWindow("UserLevelLoginFunction")
         Assert.True(WaitFor(Function() Combo("ComboBoxCurrentUserLevel").SelectedIndex = 0 AndAlso Ctl(Of Button)("ButtonSetNewUserLevel").Enabled))
         Settle()
         Combo("ComboBoxNewUserLevel").SelectedIndex = 2
@@ -213,7 +213,7 @@ Public Class DialogTests
         Assert.Equal(0, Device("UserLevel"))
         Assert.DoesNotContain("TXT_ACCESS_LEVEL_SET", Messages)
         ' The same device refuses a wrong reset code.
-        Open("UserLevelResetPassword")
+        OpenInWindow("UserLevelResetPassword")
         Assert.True(Ready("ButtonResetPassword"))
         Ctl(Of TextBox)("TextBoxResetPassword1").Text = "ABCE"
         Ctl(Of Button)("ButtonResetPassword").PerformClick()
@@ -224,7 +224,7 @@ Public Class DialogTests
 
     <Fact> Public Sub UpgradeWithoutPurchaseLeavesTheMeterType()
         StartDtm(True, "PVC_MeterType=1")
-        Open("BuyableFeaturesFunction")
+        OpenInWindow("BuyableFeaturesFunction")
         Assert.True(WaitFor(Function() Combo("ComboBoxCurrentMeterType").SelectedIndex = 1 AndAlso Ctl(Of Button)("ButtonSetNewmeterType").Enabled))
         Combo("ComboBoxNewMeterType").SelectedIndex = 2
         Ctl(Of TextBox)("TextBoxPassword1").Text = "FFFF"

@@ -8,7 +8,6 @@ Public Class HARTLibTestBase
     Implements IDisposable
 
     Protected ReadOnly Messages As New List(Of String)
-    Private m_Form As Form
 
     Public Sub New()
         CAppEnvironment.MessageHook = Function(text, caption, buttons)
@@ -20,27 +19,11 @@ Public Class HARTLibTestBase
     ''' <summary>Opens the function in the DTM's GUI control, shown in a window; returns the function's control.</summary>
     Protected Function Open(id As String, Optional online As Boolean = True) As Control
         If Frame Is Nothing Then StartDtm(online)
-        If m_Form IsNot Nothing Then m_Form.Dispose()
-        m_Form = New Form With {.Size = New Size(1000, 800)}
-        Dim gui = Frame.CreateGuiControl()
-        gui.Dock = DockStyle.Fill
-        m_Form.Controls.Add(gui)
-        m_Form.Show()
-        Dim ctrl = CType(gui.OpenFunction(Frame.Dtm, id), IExternGUIControl)
-        Return ctrl.ExternControl
+        Return OpenInWindow(id)
     End Function
 
     Protected Function Device(item As String) As String
         Return Frame.Device.GetValue(item)
-    End Function
-
-    Protected Shared Function Find(root As Control, name As String) As Control
-        For Each c As Control In root.Controls
-            If c.Name = name Then Return c
-            Dim found = Find(c, name)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
     End Function
 
     ''' <summary>A mouse click or release on a control that has no PerformClick.</summary>
@@ -49,7 +32,7 @@ Public Class HARTLibTestBase
     End Sub
 
     Protected Shared Sub ClickPicture(button As Control)
-        Raise(button.Controls(0), "OnClick", EventArgs.Empty)
+        Click(button.Controls(0))
     End Sub
 
     Protected Shared Sub MouseUp(c As Control)
@@ -57,7 +40,7 @@ Public Class HARTLibTestBase
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        CloseWindow()
         CAppEnvironment.MessageHook = Nothing
-        If m_Form IsNot Nothing Then m_Form.Dispose()
     End Sub
 End Class

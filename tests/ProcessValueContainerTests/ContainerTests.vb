@@ -23,15 +23,6 @@ Public Class ContainerTests
         Return win.Controls.OfType(Of ToolStrip)().First().Items.OfType(Of ToolStripButton)().First(Function(b) b.Text = text)
     End Function
 
-    Private Shared Function Find(parent As Control, name As String) As Control
-        For Each c As Control In parent.Controls
-            If c.Name = name Then Return c
-            Dim inner = Find(c, name)
-            If inner IsNot Nothing Then Return inner
-        Next
-        Return Nothing
-    End Function
-
     ''' <summary>Records until the latest record has the given index, then stops.</summary>
     Private Shared Sub Record(win As CTrendMainWindow, latest As Integer)
         Button(win, "Record").PerformClick()
