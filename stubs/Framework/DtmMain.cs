@@ -279,6 +279,7 @@ namespace DtmMainLib.GUI
         private CDtmMainPrototypeHART m_dtm;
         private IFunctionArgument[] m_args;
         private IAppEnvironment m_env;
+        private System.Threading.SynchronizationContext m_uiThread;
 
         /// <summary>The opened function's control, or Nothing.</summary>
         public IExternGUIControl FunctionControl { get; private set; }
@@ -289,6 +290,7 @@ namespace DtmMainLib.GUI
             m_dtm = a_dtm;
             m_args = a_dtm.BuildArguments(a_functionId);
             m_env = a_dtm.CreateEnvironment();
+            m_uiThread = System.Threading.SynchronizationContext.Current;
             object result = a_dtm.RunFunction(a_functionId, m_args, m_env);
             var ctrl = result as IExternGUIControl;
             if (ctrl == null)
@@ -310,16 +312,15 @@ namespace DtmMainLib.GUI
 
         private void OnUpdateData(object sender, EventArgs e)
         {
-            // A control may ask while it is being opened, before this host has a window: post to the UI thread then.
-            Action<MethodInvoker> post = a => { if (IsHandleCreated) BeginInvoke(a); else System.Threading.SynchronizationContext.Current.Post(_ => a(), null); };
-            post(new MethodInvoker(() =>
+            // Posted to the UI thread: a control may ask while it is being opened, before this host has a window.
+            m_uiThread.Post(_ =>
             {
                 if (FunctionControl == null) return;
                 FunctionControl.UpdateDataFromExternalControl(m_args, m_env);
                 m_dtm.TakeArguments(m_args);
                 m_dtm.RefreshArguments(m_args);
                 FunctionControl.UpdateDataToExternalControl(m_args, m_env);
-            }));
+            }, null);
         }
 
         /// <summary>Asks the function to close; False keeps it open.</summary>
