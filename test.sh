@@ -7,7 +7,7 @@ dotnet build HART45DTM.slnx -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 log=$(mktemp)
 set +e
-MONO_IOMAP=all xvfb-run -a mono "$runner" out/*Tests.dll -noshadow -parallel none -appdomains denied 2>&1 | tee "$log"
+xvfb-run -a mono "$runner" out/*Tests.dll -noshadow -parallel none -appdomains denied 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
 total=$(grep -oE 'Total: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')

@@ -66,6 +66,7 @@ Namespace CProcessValueContainerMainWindow
             m_Save = New ToolStripButton("Save", My.Resources.Button6)
             Dim view As New ToolStripDropDownButton("View", My.Resources.Button7)
             bar.Items.AddRange(New ToolStripItem() {m_Record, New ToolStripSeparator, m_Previous, m_Next, m_RecordNo, m_LatestNo, m_GoTo, New ToolStripSeparator, m_Load, m_Save, New ToolStripSeparator, view})
+            m_RecordNo.TextBox.MinimumSize = New Size(m_RecordNo.Width, 0) ' the box itself, not only its item, as wide as a three-digit record number
 
             Dim configPanel As New Panel With {.Dock = DockStyle.Left, .Width = 230, .AutoScroll = True}
             Controls.Add(m_TrendPanel)
@@ -142,20 +143,6 @@ Namespace CProcessValueContainerMainWindow
         Public Sub SetMaxCommunicationRetries(ByVal a_Retries As Integer)
             m_MaxRetries = a_Retries
         End Sub
-
-        ''' <summary>The records.</summary>
-        Public ReadOnly Property Records() As IDataManager
-            Get
-                Return m_DataManager
-            End Get
-        End Property
-
-        ''' <summary>The messages in the error list.</summary>
-        Public ReadOnly Property ErrorMessages() As ListBox.ObjectCollection
-            Get
-                Return m_ErrorList.ListBoxErrorWarning.Items
-            End Get
-        End Property
 
         Private Sub m_Record_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Record.CheckedChanged
             If m_Record.Checked Then
@@ -243,26 +230,18 @@ Namespace CProcessValueContainerMainWindow
 
         Private Sub m_Load_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_Load.Click
             Using dlg As New OpenFileDialog With {.Filter = m_LoadSave.LoadFilter, .InitialDirectory = m_LoadSave.LoadDefaultpath}
-                If dlg.ShowDialog(Me) = DialogResult.OK Then LoadRecords(dlg.FileName, dlg.FilterIndex)
+                If dlg.ShowDialog(Me) = DialogResult.OK Then
+                    m_LoadSave.Load(m_DataManager, dlg.FileName, dlg.FilterIndex)
+                    ShowRecordNo()
+                End If
             End Using
         End Sub
 
         Private Sub m_Save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_Save.Click
             Using dlg As New SaveFileDialog With {.Filter = m_LoadSave.SaveFilter, .InitialDirectory = m_LoadSave.SaveDefaultpath,
                                                   .FileName = m_LoadSave.DefaultFileName, .DefaultExt = m_LoadSave.DefaultFileType}
-                If dlg.ShowDialog(Me) = DialogResult.OK Then SaveRecords(dlg.FileName, dlg.FilterIndex)
+                If dlg.ShowDialog(Me) = DialogResult.OK Then m_LoadSave.Save(m_DataManager, dlg.FileName, dlg.FilterIndex)
             End Using
-        End Sub
-
-        ''' <summary>What Load does once its file dialog is answered.</summary>
-        Public Sub LoadRecords(ByVal a_File As String, ByVal a_FilterIndex As Integer)
-            m_LoadSave.Load(m_DataManager, a_File, a_FilterIndex)
-            ShowRecordNo()
-        End Sub
-
-        ''' <summary>What Save does once its file dialog is answered.</summary>
-        Public Sub SaveRecords(ByVal a_File As String, ByVal a_FilterIndex As Integer)
-            m_LoadSave.Save(m_DataManager, a_File, a_FilterIndex)
         End Sub
 
         Public Overrides Function Close() As Boolean

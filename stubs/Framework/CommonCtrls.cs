@@ -68,18 +68,21 @@ namespace CommonCtrls.Controls
     /// <summary>The current output chart: current over the range, with the actual and the error current as values.</summary>
     public class CCurrentOutputSettings : Control
     {
+        private double m_actualCurrent, m_errorCurrent;
+        private bool m_actualCurrentVisible, m_errorCurrentVisible, m_errorCurrentActive;
+
         public CCurrentOutputSettings() { DoubleBuffered = true; }
-        public double ActualCurrent { get; set; }
+        public double ActualCurrent { get { return m_actualCurrent; } set { m_actualCurrent = value; Invalidate(); } }
         public double CurrentMin { get; set; }
         public double CurrentMax { get; set; }
-        public double ErrorCurrent { get; set; }
+        public double ErrorCurrent { get { return m_errorCurrent; } set { m_errorCurrent = value; Invalidate(); } }
         public double RangeMin { get; set; }
         public double RangeMax { get; set; }
         public double ScaleMin { get; set; }
         public double ScaleMax { get; set; }
-        public bool ActualCurrentVisible { get; set; }
-        public bool ErrorCurrentVisible { get; set; }
-        public bool ErrorCurrentActive { get; set; }
+        public bool ActualCurrentVisible { get { return m_actualCurrentVisible; } set { m_actualCurrentVisible = value; Invalidate(); } }
+        public bool ErrorCurrentVisible { get { return m_errorCurrentVisible; } set { m_errorCurrentVisible = value; Invalidate(); } }
+        public bool ErrorCurrentActive { get { return m_errorCurrentActive; } set { m_errorCurrentActive = value; Invalidate(); } }
         public bool ScaleLabelsVisible { get; set; }
         public bool TextYAxisHorizontal { get; set; }
         public string ErrorCurrentText { get; set; }

@@ -21,7 +21,8 @@ namespace CommonCtrls
 
         /// <summary>Records charted.</summary>
         public int Count { get { return m_values.Count; } }
-        public int NoOfVisibleValues { get; set; }
+        private int m_noOfVisibleValues;
+        public int NoOfVisibleValues { get { return m_noOfVisibleValues; } set { m_noOfVisibleValues = value; Invalidate(); } }
         public void Clear() { m_times.Clear(); m_values.Clear(); m_cursor = -1; Invalidate(); }
         public void ResetPositionCursor() { m_cursor = -1; Invalidate(); }
         public void SetPositionCursor(int a_index) { m_cursor = a_index; Invalidate(); }
@@ -57,8 +58,9 @@ namespace CommonCtrls
 
         public string UnitText { get; set; }
         public string YAxisText { get; set; }
-        public bool ShowDot { get; set; }
-        public bool LegendVisible { get; set; }
+        private bool m_showDot, m_legendVisible;
+        public bool ShowDot { get { return m_showDot; } set { m_showDot = value; Invalidate(); } }
+        public bool LegendVisible { get { return m_legendVisible; } set { m_legendVisible = value; Invalidate(); } }
 
         [IndexerName("SingleTrendVisible")]
         public bool this[int a_index]

@@ -284,6 +284,9 @@ namespace DtmMainLib.GUI
         /// <summary>The opened function's control, or Nothing.</summary>
         public IExternGUIControl FunctionControl { get; private set; }
 
+        /// <summary>The opened function asks the frame to open another function (its ID or its NUMBER).</summary>
+        public event OpenDTMFunctionNodeRequestedEventHandler OpenFunctionRequested;
+
         /// <summary>Runs the function; a control result is docked here, any other result is returned.</summary>
         public object OpenFunction(CDtmMainPrototypeHART a_dtm, string a_functionId)
         {
@@ -300,6 +303,7 @@ namespace DtmMainLib.GUI
             }
             FunctionControl = ctrl;
             ctrl.updateDataEvent += OnUpdateData;
+            ctrl.OpenDTMFunctionNodeRequestedEvent += (s, e) => { var h = OpenFunctionRequested; if (h != null) h(this, e); };
             ctrl.ExternControl.Dock = DockStyle.Fill;
             Controls.Add(ctrl.ExternControl);
             ctrl.SetLanguage(a_dtm.Language);

@@ -82,7 +82,7 @@ namespace DeviceStandIn
         {
             var answers = new List<Action>();
             for (int i = 0; i < a_requestItems.Length; i++)
-                if (!string.IsNullOrEmpty(a_requestItems[i])) Store(a_requestItems[i], a_requestValues[i]);
+                if (!string.IsNullOrEmpty(a_requestItems[i])) SetValue(a_requestItems[i], a_requestValues[i]);
             foreach (string item in a_items)
             {
                 string it = item;

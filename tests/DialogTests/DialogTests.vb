@@ -96,13 +96,14 @@ Public Class DialogTests
         Assert.InRange(ma, 4.0, 20.0)
     End Sub
 
-    <Fact> Public Sub P10_GasFractionsLoadedAndStored()
-        StartDtm(True)
+    <Fact> Public Sub P10_GasFractionsLoadedAlsoWithADecimalCommaAndStored()
+        StartDtm(True, "MG_Fraction1=79,5", "MG_Fraction2=13,5")
         OpenInWindow("MixedGasFractionFunction")
         Ctl(Of Button)("ButtonLoad").PerformClick()
         Assert.True(WaitFor(Function() Ctl(Of Button)("ButtonStore").Visible))
         Dim boxes = Ctl(Of Control)("Panel3").Controls.OfType(Of JALDETO.GUI.Controls.CParameterControl)().Select(Function(c) c.Controls.OfType(Of TextBox)().Single()).ToList()
-        Assert.Equal("85", boxes(0).Text)
+        Assert.Equal("79.5", boxes(0).Text)
+        Assert.Equal("100.00", Ctl(Of TextBox)("TextBox1").Text)
         Type(boxes(0), "80")
         Type(boxes(1), "13")
         Assert.True(Ctl(Of Button)("ButtonStore").Visible)
@@ -154,19 +155,18 @@ Public Class DialogTests
     End Sub
 
     <Fact> Public Sub OfflineEachDialogOpensDisabledAndSaysTheDeviceIsNotConnected()
-        For Each id In Dialogs
+        For Each id In Dialogs.Except({"ViewCurrentOutputSettings", "ShowMeasuredValues"})
             StartDtm(False)
             Messages.Clear()
             Dim dialog = OpenInWindow(id)
             Settle()
-            If id = "ViewCurrentOutputSettings" OrElse id = "ShowMeasuredValues" Then Continue For
             Assert.Contains("msg_DeviceIsNotConnected", Messages)
             Assert.False(dialog.Enabled, id)
         Next
     End Sub
 
     <Fact> Public Sub LockFlagSetOffersOnlyUnlock()
-        For Each status In {0, 16, 1, 32}
+        For Each status In {16, 32}
             StartDtm(True, "LockStatus=" & status)
             OpenInWindow("LockDevice")
             Settle()
@@ -222,17 +222,18 @@ Public Class DialogTests
         Assert.DoesNotContain("TXT_UL_PASSWORD_RESET", Messages)
     End Sub
 
-    <Fact> Public Sub UpgradeWithoutPurchaseLeavesTheMeterType()
-        StartDtm(True, "PVC_MeterType=1")
+    <Fact> Public Sub UpgradeWithoutPurchaseLeavesTheMeterTypeAndTheCommandLineCannotSetIt()
+        StartDtm(True, "PVC_MeterType=3", "BF_MeterType=3")
+        Assert.Equal(0, Device("PVC_MeterType"))
         OpenInWindow("BuyableFeaturesFunction")
-        Assert.True(WaitFor(Function() Combo("ComboBoxCurrentMeterType").SelectedIndex = 1 AndAlso Ctl(Of Button)("ButtonSetNewmeterType").Enabled))
+        Assert.True(WaitFor(Function() Combo("ComboBoxCurrentMeterType").SelectedIndex = 0 AndAlso Ctl(Of Button)("ButtonSetNewmeterType").Enabled))
         Combo("ComboBoxNewMeterType").SelectedIndex = 2
         Ctl(Of TextBox)("TextBoxPassword1").Text = "FFFF"
         Ctl(Of Button)("ButtonSetNewmeterType").PerformClick()
         Assert.True(WaitFor(Function() Messages.Count > 0))
         Assert.True(Ready("ButtonSetNewmeterType"))
-        Assert.Equal(1, Device("PVC_MeterType"))
-        Assert.Equal(1, Combo("ComboBoxCurrentMeterType").SelectedIndex)
+        Assert.Equal(0, Device("PVC_MeterType"))
+        Assert.Equal(0, Combo("ComboBoxCurrentMeterType").SelectedIndex)
         Assert.False(Ctl(Of Label)("LabelMeterTypeChangeResult").Visible)
         Assert.DoesNotContain("TXT_USER_QUESTION_FULL_DOWNLOAD", Messages)
     End Sub

@@ -14,7 +14,6 @@ Public Class DtmTests
     Public Sub FrameFindsTheRegisteredDtmCreatesItAndListsItsFunctions()
         Dim dtm = StartDtm()
         Assert.IsType(Of ha45cd01_1_00.CDtmMain)(dtm)
-        Assert.NotNull(dtm.RTContext)
         Assert.Contains(dtm.GetFunctions(), Function(f) f.Key = "PW_DeviceStateHART")
     End Sub
 

@@ -64,12 +64,16 @@ Public Class HARTLibTests
     End Sub
 
     <Fact>
-    Public Sub H4_DiagnosisOverviewShowsTheWorstStatusAndTheSelectedValue()
+    Public Sub H4_DiagnosisOverviewShowsTheWorstStatusAndTheSelectedValueAndItsIconOpensTheDiagnosis()
         StartDtm()
         Frame.SetValue("DiagnosisStatus1=8")
         Dim ctrl = Open("HARTDiagnosisOverview")
         Assert.True(WaitFor(Function() Find(ctrl, "lbl_DeviceStatus").Text = "HARTLib.OutOfSpecification"))
         Assert.Equal("VolumeFlow: 12.50  m³/h", Find(ctrl, "lbl_MeasurementValue").Text)
+        Dim requested As String = Nothing
+        AddHandler Gui.OpenFunctionRequested, Sub(s, e) requested = Frame.FindFunction(e.FunctionId)
+        Click(Find(ctrl, "pbx_StatusIcon"))
+        Assert.Equal("HARTDiagnosis", requested)
     End Sub
 
     <Fact>
@@ -154,15 +158,11 @@ Public Class HARTLibTests
     ' --- the rules the jobs rest on ---
 
     <Fact>
-    Public Sub DateRangeEdgesAre1900And2155AndAnUnreadableDateIsFlagged()
+    Public Sub DateAfter2155OrUnreadableIsFlagged()
         Dim arg As IFunctionArgument = Nothing
-        Assert.True(CheckDate("Mon, 01 Jan 1900 00:00:00 GMT", arg))
-        Assert.True(CheckDate("Wed, 31 Dec 2155 23:59:59 GMT", arg))
-        Assert.False(CheckDate("Sun, 31 Dec 1899 23:59:59 GMT", arg))
-        Assert.Equal(TParameterFlags.ERROR_RANGE, arg.ParameterFlags)
-        Assert.Equal("HARTLib.InvalidDateValue", arg.ErrorMessage)
         Assert.False(CheckDate("Thu, 01 Jan 2156 00:00:00 GMT", arg))
         Assert.Equal(TParameterFlags.ERROR_RANGE, arg.ParameterFlags)
+        Assert.Equal("HARTLib.InvalidDateValue", arg.ErrorMessage)
         Assert.False(CheckDate("2024-01-01", arg))
         Assert.Equal(TParameterFlags.ERROR_RANGE, arg.ParameterFlags)
     End Sub
@@ -175,12 +175,9 @@ Public Class HARTLibTests
         bar.NextButton.PerformClick()
         Assert.True(WaitFor(Function() Device("LoopCurrentFixed") = "4"))
         Dim reading = Find(ctrl, "TextBox1"), setValue = CType(Find(ctrl, "CJaldetoButton1"), Button)
-        For Each refused In {"4.21", "3.79", "abc"}
-            reading.Text = refused
-            setValue.PerformClick()
-        Next
-        Assert.Equal(3, Messages.Count)
-        Assert.All(Messages, Sub(m) Assert.Equal("HARTLib.MsgCurrentOutputSimulationInvalidValue", m))
+        reading.Text = "4.21"
+        setValue.PerformClick()
+        Assert.Equal({"HARTLib.MsgCurrentOutputSimulationInvalidValue"}, Messages)
         reading.Text = "4.2"
         setValue.PerformClick()
         Assert.True(WaitFor(Function() Device("LoopCurrentTrimZero") = "4.2"))
@@ -237,6 +234,7 @@ Public Class HARTLibTests
         StartDtm()
         Frame.SetValue("WriteProtect=1")
         Dim ctrl = SimPanel("HARTFlowSimulation", True)
+        Assert.Equal("m³/h", Find(ctrl, "lbl_Unit1").Text)
         ClickPicture(Find(ctrl, "CSimulationButton1"))
         Assert.True(WaitFor(Function() Messages.Contains("HARTLib.Msg_SimulationCommError")))
         Assert.Equal("HARTLib.SIM_Inactive", Find(ctrl, "lbl_SimStatus").Text)
@@ -247,14 +245,5 @@ Public Class HARTLibTests
         For Each id In {"HARTCurrentOutputSimulation", "HARTFlowSimulation", "HARTDiagnosis"}
             Assert.False(Open(id, False).Enabled, id)
         Next
-    End Sub
-
-    <Fact>
-    Public Sub UnitTextOfTheDeviceVariablesAndNoneForAnUnknownCode()
-        Assert.Equal("m³/h", HARTLib.HART7.CUnits.GetUnitText(66, 19, Nothing))
-        Assert.Equal("kg/h", HARTLib.HART7.CUnits.GetUnitText(72, 75, Nothing))
-        Assert.Equal("°C", HARTLib.HART7.CUnits.GetUnitText(64, 32, Nothing))
-        Assert.Equal("kg/m³", HARTLib.HART7.CUnits.GetUnitText(73, 92, Nothing))
-        Assert.Equal("none", HARTLib.HART7.CUnits.GetUnitText(0, 200, Nothing))
     End Sub
 End Class

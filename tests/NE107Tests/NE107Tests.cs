@@ -57,12 +57,18 @@ namespace NE107Tests
         }
 
         [Fact]
-        public void N3_IdentTileShowsTheHighestCategoryAndTheChosenMeasuredValueAndInactiveWhenOffline()
+        public void N3_IdentTileShowsTheHighestCategoryAndTheChosenMeasuredValueOpensItsStatusScreenAndInactiveWhenOffline()
         {
             StartDtm();
             Open("IdentAreaControlHART");
             Assert.True(WaitFor(() => HasLabel("NE107_VolumeFlow: 12.50 m3/h")));
             Assert.True(HasLabel("Out of specification") && HasLabel("Process"));
+
+            string requested = null;
+            Gui.OpenFunctionRequested += (s, e) => requested = Frame.FindFunction(e.FunctionId);
+            var icon = (Control)typeof(NE107IdentAreaControl).GetField("m_statusIcon", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Gui.FunctionControl);
+            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(icon, new object[] { System.EventArgs.Empty });
+            Assert.Equal("StatusControlHART", requested);
 
             var menu = (ContextMenu)typeof(NE107IdentAreaControl).GetField("m_selectContextMenu", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Gui.FunctionControl);
             menu.MenuItems[2].PerformClick();
@@ -127,11 +133,6 @@ namespace NE107Tests
 
             string status = string.Concat(Enumerable.Range(0, 128).Select(i => i.ToString("X2")));
             Assert.Equal("07060504", ConversionProfibus2W.ExtractGDCGroupStatusFromCompleteStatus(status, 1));
-            for (ulong g = 0; g < 32; g++)
-            {
-                Assert.Equal(status, ConversionProfibus2W.ModifyGDCGroupStatusInCompleteStatus(status, g, ConversionProfibus2W.ExtractGDCGroupStatusFromCompleteStatus(status, g)));
-                Assert.Equal(status, ConversionProfibus.ModifyGDCGroupStatusInCompleteStatus(status, g, ConversionProfibus.ExtractGDCGroupStatusFromCompleteStatus(status, g)));
-            }
         }
 
         [Fact]

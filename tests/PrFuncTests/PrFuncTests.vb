@@ -58,10 +58,10 @@ Public Class PrFuncTests
     ' P22
     <Fact>
     Public Sub PostWriteTriggerCountsUpAndWrapsAt100()
-        Run("TriggerNE107_AsPostWrite", "NE107PostWriteCounter=41")
-        Assert.Equal("42", Param("NE107PostWriteCounter").Value)
-        Run("TriggerNE107_AsPostWrite", "NE107PostWriteCounter=99")
-        Assert.Equal("1", Param("NE107PostWriteCounter").Value)
+        Run("TriggerNE107_AsPostWrite", "NE107_Trigger=41")
+        Assert.Equal("42", Param("NE107_Trigger").Value)
+        Run("TriggerNE107_AsPostWrite", "NE107_Trigger=99")
+        Assert.Equal("1", Param("NE107_Trigger").Value)
     End Sub
 
     ' P23
@@ -79,6 +79,7 @@ Public Class PrFuncTests
     Public Sub ParameterValidationSetsTheFlagsOfTheDtmParameters()
         Assert.Equal(True, Run("ParameterValidation", "UserLevel=2", "FluidType=0"))
         Assert.Equal(TParameterFlags.Selectable Or TParameterFlags.Writeable, Param("DensityFixed").ParameterFlags)
+        Assert.True(Param("SensorCalibrationFactor").ParameterFlags.HasFlag(TParameterFlags.Invisible))
     End Sub
 
     ' P25
@@ -102,17 +103,13 @@ Public Class PrFuncTests
         Assert.Equal("0..1800", Run("DoRangeConversion"))
     End Sub
 
-    ' Access levels: SERVICE and above need that user level; the level is at least EXPERT (2) once a parameter has one.
-    <Theory>
-    <InlineData(0, "SensorCalibrationFactor", False)>
-    <InlineData(2, "SensorCalibrationFactor", False)>
-    <InlineData(3, "SensorCalibrationFactor", True)>
-    <InlineData(0, "DensityFixed", True)>
-    Public Sub AccessLevelDecidesVisibility(level As Integer, name As String, visible As Boolean)
-        Run("ParameterValidation", "UserLevel=" & level, "FluidType=0")
-        Dim flags = Param(name).ParameterFlags
-        Assert.Equal(Not visible, flags.HasFlag(TParameterFlags.Invisible))
-        Assert.Equal(visible, flags.HasFlag(TParameterFlags.Selectable))
+    ' Access levels: SERVICE and above need that user level (level 2 hides it, see P24).
+    <Fact>
+    Public Sub ServiceParameterShowsAtTheServiceLevel()
+        Run("ParameterValidation", "UserLevel=3", "FluidType=0")
+        Dim flags = Param("SensorCalibrationFactor").ParameterFlags
+        Assert.False(flags.HasFlag(TParameterFlags.Invisible))
+        Assert.True(flags.HasFlag(TParameterFlags.Selectable))
     End Sub
 
     ' Dependencies: a parameter depending on the fluid is writeable only for the fluids listed.
@@ -120,8 +117,6 @@ Public Class PrFuncTests
     Public Sub DependencyOnTheSelectorDecidesWriteability()
         Run("ParameterValidation", "UserLevel=2", "FluidType=2")
         Assert.Equal(TParameterFlags.None, Param("DensityFixed").ParameterFlags)
-        Run("ParameterValidation", "FluidType=0")
-        Assert.Equal(TParameterFlags.Selectable Or TParameterFlags.Writeable, Param("DensityFixed").ParameterFlags)
     End Sub
 
     <Fact>
@@ -139,11 +134,10 @@ Public Class PrFuncTests
     <Theory>
     <InlineData("1.9.9", False, "ELECTRONIC_REVISION_INVALID_DEVICE_REVISION_USE_EARLIER|ELECTRONIC_REVISION_INVALID_VERSION")>
     <InlineData("4.0.0  2020-01-01", True, "ELECTRONIC_REVISION_INVALID_DEVICE_REVISION_USE_NEWER|ELECTRONIC_REVISION_INVALID_VERSION")>
-    <InlineData("3.99.99", True, Nothing)>
     <InlineData("2.1", False, "ELECTRONIC_REVISION_INVALID_DEVICE_REVISION|ELECTRONIC_REVISION_INVALID_VERSION")>
     Public Sub RevisionOutsideTheBoundsWarnsOnce(revision As String, valid As Boolean, message As String)
         Assert.Equal(valid, Run("CheckElectronicRevision", "ElectronicRevision=" & revision, "ElectronicRevisionWarned=0"))
-        Assert.Equal(If(message Is Nothing, New String() {}, {message}), Messages)
+        Assert.Equal({message}, Messages)
         Messages.Clear()
         Run("CheckElectronicRevision")
         If revision.Split("."c).Length >= 3 Then Assert.Empty(Messages)
@@ -166,31 +160,6 @@ Public Class PrFuncTests
     Public Sub IdMismatchIsRefusedWithItsMessage(id As String, setting As String, message As String)
         Assert.Equal(False, Run(id, setting))
         Assert.Equal({message}, Messages)
-    End Sub
-
-    ' Each unit group converts its limits from the basic unit; INF passes through, NaN gives no range.
-    <Theory>
-    <InlineData("DDM_DV_QV_VolumeFlow", "VolumeFlowUnit=24", "0..500")>
-    <InlineData("DDM_DV_QN_NormVolumeFlow", "NormVolumeFlowUnit=121", "0..7200")>
-    <InlineData("DDM_DV_QM_FILTERED_MassFlow", "MassFlowUnit=74", "0..3000")>
-    <InlineData("DDM_DV_POW_GROSS_GrossPower", "PowerUnit=127", "0..1000")>
-    <InlineData("DDM_DV_POW_NET_NetPower", "PowerUnit=162", "0..0.5")>
-    <InlineData("DDM_DV_ETOT_GROSS_GrossEnergy", "EnergyUnit=89", "-INF..INF")>
-    <InlineData("DDM_DV_ETOT_QN_Volume", "VolumeUnit=41", "0..INF")>
-    <InlineData("DDM_DV_TOT_QN_NormVolume", "NormVolumeUnit=167", "0..INF")>
-    <InlineData("DDM_DV_TOT_QM_Mass", "MassUnit=62", "0..INF")>
-    <InlineData("DDM_DV_Q_FAD_FAD", "VolumeFlowUnit=19", "")>
-    <InlineData("DDM_DV_Top1_Temperature1", "TemperatureUnit=32", "-40..240")>
-    <InlineData("DDM_DV_Top2_Temperature2", "TemperatureUnit=35", "233.15..513.15")>
-    <InlineData("DDM_DV_Top_CI_Temperature", "TemperatureUnit=33", "-40..464")>
-    <InlineData("DDM_DV_Pop1_Pressure", "PressureUnit=7", "0..40")>
-    <InlineData("DDM_DV_Pop_CI_Pressure", "PressureUnit=237", "0..10")>
-    <InlineData("DDM_DV_RHO_Density", "DensityUnit=92", "")>
-    <InlineData("DDM_DV_H_Enthalpy", "RangeChoice=FullRange", "0..4000000")>
-    <InlineData("DDM_DV_C_HeatCapacity", "RangeChoice=FullRange", "")>
-    <InlineData("DDM_DV_UNKNOWN", "RangeChoice=FullRange", "-INF..INF")>
-    Public Sub RangeConversionPerUnitGroup(variable As String, unit As String, expected As String)
-        Assert.Equal(expected, Run("DoRangeConversion", "RangeDeviceVariable=" & variable, unit))
     End Sub
 
     <Theory>

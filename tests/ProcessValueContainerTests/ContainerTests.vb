@@ -5,7 +5,7 @@ Imports ProcessValueContainer.CProcessValueContainerMainWindow
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' T1-T3: the process value container opened from the frame as one of the DTM's functions, recording from the device
-' stand-in through the 005 plug-ins the data model names.
+' stand-in through the 005 plug-ins the data model names; read and driven through the window's own controls.
 Public Class ContainerTests
     Inherits FrameTestBase
     Implements IDisposable
@@ -19,16 +19,54 @@ Public Class ContainerTests
         Return CType(m_Gui.OpenFunction(Frame.Dtm, "ProcessValueContainer"), CTrendMainWindow)
     End Function
 
+    Private Shared Function Bar(win As CTrendMainWindow) As ToolStrip
+        Return win.Controls.OfType(Of ToolStrip)().First()
+    End Function
+
     Private Shared Function Button(win As CTrendMainWindow, text As String) As ToolStripButton
-        Return win.Controls.OfType(Of ToolStrip)().First().Items.OfType(Of ToolStripButton)().First(Function(b) b.Text = text)
+        Return Bar(win).Items.OfType(Of ToolStripButton)().First(Function(b) b.Text = text)
+    End Function
+
+    ''' <summary>The record number box: the record shown.</summary>
+    Private Shared Function RecordNo(win As CTrendMainWindow) As ToolStripTextBox
+        Return Bar(win).Items.OfType(Of ToolStripTextBox)().First()
+    End Function
+
+    ''' <summary>The index of the latest record, from the label beside the record number box ("/ n").</summary>
+    Private Shared Function Latest(win As CTrendMainWindow) As Integer
+        Return CInt(Bar(win).Items.OfType(Of ToolStripLabel)().First(Function(l) l.Text.StartsWith("/ ")).Text.Substring(2))
+    End Function
+
+    Private Shared Function ErrorList(win As CTrendMainWindow) As ListBox
+        Return CType(Find(win, "ListBoxErrorWarning"), ListBox)
     End Function
 
     ''' <summary>Records until the latest record has the given index, then stops.</summary>
-    Private Shared Sub Record(win As CTrendMainWindow, latest As Integer)
+    Private Shared Sub Record(win As CTrendMainWindow, upTo As Integer)
         Button(win, "Record").PerformClick()
-        Assert.True(WaitFor(Function() win.Records.GetLatestDataIndex() >= latest, 15000))
+        Assert.True(WaitFor(Function() Latest(win) >= upTo, 15000))
         Button(win, "Record").PerformClick()
     End Sub
+
+    ''' <summary>Clicks Load or Save and answers its file dialog with the file and the filter (1-based).</summary>
+    Private Shared Sub LoadOrSave(win As CTrendMainWindow, text As String, file As String, filterIndex As Integer)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   Dim boxes = AllControls(dialog).Where(Function(c) c.GetType() Is GetType(ComboBox)).Cast(Of ComboBox)().ToList()
+                                   boxes(0).SelectedIndex = filterIndex - 1
+                                   boxes(1).Text = file
+                                   AllControls(dialog).OfType(Of Windows.Forms.Button)().First(Function(b) b.Text = text OrElse b.Text = "Open").PerformClick()
+                               End Sub
+        timer.Start()
+        Button(win, text).PerformClick()
+    End Sub
+
+    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If m_Gui IsNot Nothing Then m_Gui.CloseFunction()
@@ -41,10 +79,8 @@ Public Class ContainerTests
     Public Sub T1_RecordsTheDevicesMeasuredValuesAndOfflineCannotRecord()
         Dim win = Open(True)
         Record(win, 2)
-        Dim first = win.Records.GetDataByIndex(0), latest = win.Records.GetDataByIndex(2)
-        Assert.NotEqual(first.MeasurementValues.VolumeFlowValue, latest.MeasurementValues.VolumeFlowValue)
-        Assert.Equal(Double.Parse(Frame.Device.GetValue("PVC_Temperature1"), Globalization.CultureInfo.InvariantCulture), CDbl(latest.MeasurementValues.Temp1Value))
-        Assert.Empty(win.ErrorMessages)
+        Assert.Equal(CStr(Latest(win)), RecordNo(win).Text)
+        Assert.Empty(ErrorList(win).Items)
         m_Gui.CloseFunction()
 
         Dim offline = Open(False)
@@ -55,40 +91,35 @@ Public Class ContainerTests
     Public Sub T2_StepsThroughTheRecordsAndShowsOneSharedConfiguration()
         Dim win = Open(True)
         Record(win, 2)
-        Dim latest = win.Records.GetLatestDataIndex()
-        Assert.Equal(latest, win.Records.GetCurrentIndex())
+        Dim last = Latest(win)
         Button(win, "Previous").PerformClick()
-        Assert.Equal(latest - 1, win.Records.GetCurrentIndex())
+        Assert.Equal(CStr(last - 1), RecordNo(win).Text)
         Button(win, "Next").PerformClick()
-        Assert.Equal(latest, win.Records.GetCurrentIndex())
-        win.Controls.OfType(Of ToolStrip)().First().Items.OfType(Of ToolStripTextBox)().First().Text = "0"
+        Assert.Equal(CStr(last), RecordNo(win).Text)
+        RecordNo(win).Text = "0"
         Button(win, "Go to").PerformClick()
-        Assert.Equal(0, win.Records.GetCurrentIndex())
+        Assert.Equal("0", RecordNo(win).Text)
         Assert.Single(AllControls(win).Where(Function(c) c.GetType().Name = "CTrendConfigCtrl"))
     End Sub
-
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
 
     <Fact>
     Public Sub T3_ARecordSavedAsMvrLoadsBackEqualAndTheCsvHasAHeaderAndALinePerRecord()
         Dim win = Open(True)
         Record(win, 2)
-        Dim count = win.Records.GetLatestDataIndex() + 1
-        Dim stamp = win.Records.GetDataByIndex(1).TimeStamp
-        win.SaveRecords(m_File & ".mvr", 1)
-        win.SaveRecords(m_File & ".csv", 2)
+        Dim count = Latest(win) + 1
+        LoadOrSave(win, "Save", m_File & ".mvr", 1)
+        LoadOrSave(win, "Save", m_File & ".csv", 2)
         Dim lines = File.ReadAllLines(m_File & ".csv")
         Assert.Equal(26, lines(0).Split(";"c).Length)
         Assert.StartsWith("Volume Flow in [", lines(0))
+        Assert.Contains("Gross Power in [kW]", lines(0))
         Assert.Equal(count + 1, lines.Length)
+        Assert.NotEqual(lines(1).Split(";"c)(0), lines(count).Split(";"c)(0))
 
         Record(win, count + 1)
-        win.LoadRecords(m_File & ".mvr", 1)
-        Assert.Equal(count - 1, win.Records.GetLatestDataIndex())
-        Assert.Equal(stamp, win.Records.GetDataByIndex(1).TimeStamp)
-        win.SaveRecords(m_File & ".2.csv", 2)
+        LoadOrSave(win, "Load", m_File & ".mvr", 1)
+        Assert.Equal(count - 1, Latest(win))
+        LoadOrSave(win, "Save", m_File & ".2.csv", 2)
         Assert.Equal(lines, File.ReadAllLines(m_File & ".2.csv"))
     End Sub
 
@@ -98,10 +129,18 @@ Public Class ContainerTests
         CType(Find(win, "NumericUpDown1"), NumericUpDown).Value = 1
         Dim record = Button(win, "Record")
         record.PerformClick()
-        Assert.True(WaitFor(Function() win.Records.GetLatestDataIndex() >= 0, 15000))
+        Assert.True(WaitFor(Function() Latest(win) >= 0, 15000))
         Frame.Device.Answering = False
         Assert.True(WaitFor(Function() Not record.Checked, 15000))
-        Assert.Equal(2, win.ErrorMessages.Count)
-        Assert.All(win.ErrorMessages.Cast(Of String)(), Sub(m) Assert.EndsWith("ErrorAsyncEvent", m))
+        Assert.Equal(2, ErrorList(win).Items.Count)
+        Assert.All(ErrorList(win).Items.Cast(Of String)(), Sub(m) Assert.EndsWith("ErrorAsyncEvent", m))
+    End Sub
+
+    <Fact>
+    Public Sub EventsOfGroupsNotFixedMappedCountAsFailuresInTheErrorList()
+        Dim events = New PrFunc_HART45Optiswirl4200.NE107.CErrorTrendNE107(InstallPath).GetNe107EventNames()
+        Dim category = Function(name As String) events.GetErrorCategory(Enumerable.Range(0, events.GetSize()).First(Function(i) events.GetEventName(i) = name))
+        Assert.Equal(&H80, CInt(category("Flow above range")))
+        Assert.Equal(16, CInt(category("Simulation active")))
     End Sub
 End Class

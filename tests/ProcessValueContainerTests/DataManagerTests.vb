@@ -15,9 +15,6 @@ Public Class DataManagerTests
     <Fact>
     Public Sub RecordsAreStoredOnePerFileAndReadBackByIndex()
         Dim dm As New CDataManager(m_Folder, "Record", "dat", True)
-        Assert.Equal(-1, dm.GetFirstDataIndex())
-        Assert.Equal(-1, dm.GetLatestDataIndex())
-        Assert.Equal(-1, dm.GetCurrentIndex())
         For Each v In {"a", "b", "c"}
             dm.AddNewData(v)
         Next

@@ -45,7 +45,7 @@ Public Class CErrorTrendNE107
 
                     ' not fixed mapped events are treated as failures (to be shure to display them correct)
                     If Not eventGroup.mappingFixed Then
-                        errorCategory = 1
+                        errorCategory = &H80
                     End If
 
                     returnValue.add(theEvent.labelRef, CInt(eventGroup.ID), CInt(theEvent.ID), errorCategory)

@@ -345,7 +345,7 @@ Namespace PrFunc_HART45Optiswirl4200
                         ' Values are rewritten with the current culture's decimal separator
                         ' because calculateDeviceButtonVisibility parses them under that culture.
                         currentControl.Value = Replace(Me.FunctionArguments(iCnt).Value, ",", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
-                        currentControl.Value = Replace(Me.FunctionArguments(iCnt).Value, ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+                        currentControl.Value = Replace(currentControl.Value, ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
 
                         currentControl.DataState = CParameterControl.e_DataState.ds_OK
                     End If
