@@ -104,6 +104,9 @@ namespace NE107Tests
             IFunctionArgument[] args;
             Assert.Equal(true, Run("NE107_PW_DeviceStateHART", out args));
             Assert.Equal("3", Param("DeviceState"));
+            Frame.SetValue("DeviceStatus=48"); // out of specification and function check
+            Run("NE107_PW_DeviceStateHART", out args);
+            Assert.Equal("7", Param("DeviceState"));
             Run("PW_DeviceStateProfibus", out args);
             Assert.Equal("4", Param("NE107_PB_DiagState"));
             Frame.SetValue("NE107_PB_DevStateSupported=0");

@@ -317,6 +317,18 @@ namespace Methods
 				case HART_FUNCTION_CHECK:
 					a_args[1].IntValue = PW_CHECK_FUNCTION;
 					return true;
+				default:
+					if ( ( deviceState & HART_FAILURE ) == HART_FAILURE )
+						a_args[1].IntValue = PW_FAILURE;
+					else if ( ( deviceState & HART_FUNCTION_CHECK ) == HART_FUNCTION_CHECK )
+						a_args[1].IntValue = PW_CHECK_FUNCTION;
+					else if ( ( deviceState & HART_OUT_OF_SPEC ) == HART_OUT_OF_SPEC )
+						a_args[1].IntValue = PW_OUT_OF_SPEC;
+					else if ( ( deviceState & HART_MAINTENANCE_REQUIRED ) == HART_MAINTENANCE_REQUIRED )
+						a_args[1].IntValue = PW_MAINTENANCE_REQUIRED;
+					else
+						a_args[1].IntValue = PW_DIAG_ACTIVE;
+					break;
 			}
 
 			return true;
