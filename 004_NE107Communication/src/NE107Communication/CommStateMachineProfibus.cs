@@ -65,7 +65,8 @@ namespace NE107Communication
                     args = new IFunctionArgument[]
                     {
                         FunctionArguments[PIDX_STATUSMODE],
-                        (classicStatusMode) ? FunctionArguments[PIDX_MAPPING_CLASSIC] : FunctionArguments[PIDX_MAPPING_CONDENSED],
+                        FunctionArguments[PIDX_MAPPING_CLASSIC],
+                        FunctionArguments[PIDX_MAPPING_CONDENSED],
                         FunctionArguments[PIDX_COMPLETE_STAT],
                         FunctionArguments[m_pidx_unit],
                         FunctionArguments[m_pidx_value]
