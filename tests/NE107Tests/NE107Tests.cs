@@ -41,6 +41,11 @@ namespace NE107Tests
             Assert.True(WaitFor(() => tree.Nodes.Count == 3));
             Assert.Equal("Failure", tree.Nodes[0].Text);
             Assert.Equal("Sensor element defective", tree.Nodes[0].Nodes[0].Nodes[0].Text);
+
+            Frame.Device.SetValue("NE107_HART_Mapping", "3012" + "05" + Z(26)); // raised Process group in no category
+            Find<Button>(Gui).Single().PerformClick();
+            Assert.True(WaitFor(() => tree.Nodes.Count == 2));
+            Assert.Equal(new[] { "Failure", "Maintenance required" }, tree.Nodes.Cast<TreeNode>().Select(n => n.Text));
             Assert.Empty(Messages);
         }
 

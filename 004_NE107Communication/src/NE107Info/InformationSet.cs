@@ -108,11 +108,19 @@ namespace NE107Info
                 {
                     Category a_category1 = m_statusInfo.GetHighestPriorityCategory(a_arg1.ID);
                     Category a_category2 = m_statusInfo.GetHighestPriorityCategory(a_arg2.ID);
-                    if (a_category1.ID < a_category2.ID)
+                    if (a_category1 == null && a_category2 != null)
                     {
                         return 1;
                     }
-                    else if (a_category1.ID > a_category2.ID)
+                    else if (a_category1 != null && a_category2 == null)
+                    {
+                        return -1;
+                    }
+                    else if (a_category1 != null && a_category1.ID < a_category2.ID)
+                    {
+                        return 1;
+                    }
+                    else if (a_category1 != null && a_category1.ID > a_category2.ID)
                     {
                         return -1;
                     }
