@@ -164,6 +164,7 @@ Public Class CDataManager
     ''' <remarks></remarks>
     Public Function IncreaseSpecialDataIndex() As Boolean Implements IDataManagerInternal.IncreaseSpecialDataIndex
         m_currentDataSet = Nothing
+        Dim startIndex As Integer = m_currentDataSetIndex
         While m_currentDataSetIndex + 1 >= m_FirstFileIndex And m_currentDataSetIndex + 1 <= m_LatestFileIndex
             m_currentDataSetIndex = m_currentDataSetIndex + 1
 
@@ -172,6 +173,7 @@ Public Class CDataManager
             End If
         End While
 
+        m_currentDataSetIndex = startIndex
         Return False
     End Function
 
@@ -184,6 +186,7 @@ Public Class CDataManager
     ''' <remarks></remarks>
     Public Function DecreaseSpecialDataIndex() As Boolean Implements IDataManagerInternal.DecreaseSpecialDataIndex
         m_currentDataSet = Nothing
+        Dim startIndex As Integer = m_currentDataSetIndex
         While m_currentDataSetIndex - 1 >= m_FirstFileIndex And m_currentDataSetIndex - 1 <= m_LatestFileIndex
             m_currentDataSetIndex = m_currentDataSetIndex - 1
 
@@ -192,6 +195,7 @@ Public Class CDataManager
             End If
         End While
 
+        m_currentDataSetIndex = startIndex
         Return False
     End Function
     ''' <summary>
@@ -250,11 +254,16 @@ Public Class CDataManager
     ''' <remarks></remarks>
     Public Function removeDataByIndex(ByVal index As Integer) As Boolean Implements IDataManagerInternal.removeDataByIndex
         m_currentDataSet = Nothing
-        m_latestDataSet = Nothing
+        If index = m_LatestFileIndex Then
+            m_latestDataSet = Nothing
+        End If
 
         Try
             Dim isRemoved As Boolean = RemoveFile(m_Path, m_FileNameWithoutIndex, index.ToString, m_FileExtension)
             FindAllFileInDirectory(m_Path)
+            If m_LatestFileIndex < m_FirstFileIndex Then
+                m_LatestFileIndex = m_FirstFileIndex
+            End If
             Return isRemoved
         Catch ex As Exception
             Return False
@@ -362,8 +371,10 @@ Public Class CDataManager
         Dim explodedStringsPart2 As String() = explodedStrings(0).Split(New Char() {"_"c})
         If explodedStringsPart2 Is Nothing Then : Return : End If
         If explodedStringsPart2.Length <> 2 Then : Return : End If
+        If Not String.Equals(explodedStringsPart2(0), m_FileNameWithoutIndex, StringComparison.OrdinalIgnoreCase) Then : Return : End If
 
-        Dim index As Integer = Convert.ToInt32(explodedStringsPart2(1))
+        Dim index As Integer
+        If Not Integer.TryParse(explodedStringsPart2(1), index) Then : Return : End If
 
         If m_FirstFileIndex > index Then
             m_FirstFileIndex = index
@@ -517,7 +528,7 @@ Public Class CDataManager
                 File.Delete(foundFile)
             Next
         Catch ex As Exception
-
+            RaiseEvent ErrorOccured("Removing all files in: " & values(0) & " was not possible")
         End Try
     End Sub
     ''' <summary>
