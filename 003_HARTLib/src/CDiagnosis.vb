@@ -65,6 +65,10 @@ Partial Friend Class CDiagnosis
     ''' selection.
     ''' </summary>
     Private m_StatusDescriptionText, m_MeasuresToSolveText As String
+    ''' <summary>
+    ''' Created once: the rich text box keeps the fonts it is given and draws with them later.
+    ''' </summary>
+    Private Shared ReadOnly m_NormalFont As New Font("Arial", 9), m_BoldFont As New Font("Arial", 9, FontStyle.Bold)
 
 
 #End Region ' Globals'
@@ -372,8 +376,6 @@ Partial Friend Class CDiagnosis
             If tvw_ActiveDiagnosisValues.SelectedNode.Tag IsNot Nothing Then
                 If TypeOf (tvw_ActiveDiagnosisValues.SelectedNode.Tag) Is CDiagnosisSingleStatus Then
                     Dim selectedSingle As CDiagnosisSingleStatus = DirectCast(tvw_ActiveDiagnosisValues.SelectedNode.Tag, CDiagnosisSingleStatus)
-                    ' These fonts are created on every selection.
-                    Dim normalFont As New Font("Arial", 9), boldFont As New Font("Arial", 9, FontStyle.Bold)
 
                     lbl_ErrorCategoryDetails.Text = selectedSingle.DiagText
 
@@ -381,14 +383,14 @@ Partial Friend Class CDiagnosis
                     ' headings bold, body text normal.
                     rtb_DiagText.Text = String.Empty
 
-                    rtb_DiagText.SelectionFont = boldFont
+                    rtb_DiagText.SelectionFont = m_BoldFont
                     rtb_DiagText.AppendText(m_StatusDescriptionText & vbNewLine)
-                    rtb_DiagText.SelectionFont = normalFont
+                    rtb_DiagText.SelectionFont = m_NormalFont
                     rtb_DiagText.AppendText(selectedSingle.DiagDescription & vbNewLine & vbNewLine & vbNewLine)
 
-                    rtb_DiagText.SelectionFont = boldFont
+                    rtb_DiagText.SelectionFont = m_BoldFont
                     rtb_DiagText.AppendText(m_MeasuresToSolveText & vbNewLine)
-                    rtb_DiagText.SelectionFont = normalFont
+                    rtb_DiagText.SelectionFont = m_NormalFont
                     rtb_DiagText.AppendText(selectedSingle.DiagMeasuresToSolve & vbNewLine)
                     ' For a leaf, the category label comes from its IconIndex, not its
                     ' ErrorCategory. Error and device failure share the same large icon.
