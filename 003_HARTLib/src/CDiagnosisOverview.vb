@@ -132,6 +132,8 @@ Friend Class CDiagnosisOverview
 
     Public Function Close() As Boolean Implements PrivateFunctions.IExternGUIControl.Close
         StopTimer()
+        m_CommWatchdog.Stop()
+        AbortCommunication()
         Return True
     End Function
 
@@ -630,7 +632,9 @@ Friend Class CDiagnosisOverview
 
         ' Selecting a value triggers an immediate read, so the new value is shown without waiting
         ' for the interval.
-        If Not (m_CurrentState = State.NoComm) Then
+        If Not (m_CurrentState = State.NoComm Or _
+                m_CurrentState = State.Disabled Or _
+                m_CurrentState = State.Paused) Then
             StopTimer()
             SetState(State.ReadStatus)
         End If
