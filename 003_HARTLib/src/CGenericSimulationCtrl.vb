@@ -37,6 +37,7 @@ Partial Friend Class CGenericSimulationCtrl
 		m_UnitCode = 0
 		m_UnitClass = 0
 		m_SimulationValue = 0
+		m_ActualSimulationValue = m_LowerTransducerLimit + ((m_UpperTransducerLimit - m_LowerTransducerLimit) / 100) * tbr_SimulationValue.Value
 		tbx_SimulationValue.Text = m_ActualSimulationValue.ToString(m_NumberFormat)
 	End Sub
 
