@@ -128,7 +128,11 @@ Friend Class CHARTCurrentOutputSimulation
                     ' The text box starts at the lower limit, which is the same value
                     ' EnterSimulationMode writes.
                     TextBox1.Text = m_LowerLimitCurrentValue.ToString
-                    EnterSimulationMode()
+                    If Not EnterSimulationMode() Then
+                        CJaldetoProgressBar1.BackButton.Enabled = True
+                        State = 1
+                        Return
+                    End If
                 End If
 
                 CJaldetoLabel2.Visible = True 'CurrentValue
