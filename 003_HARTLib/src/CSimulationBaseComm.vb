@@ -365,11 +365,17 @@ Friend Class CSimulationBaseComm
             ' Button2, which is No, is the default, so a stray Enter keeps the panel and the
             ' simulation.
             If AppEnvironment.ShowMessage(Translator.GetEntry(NAME_MESSAGE_SIMULATION_STILL_RUNNING), Translator.GetEntry(NAME_CAPTION_SIMULATION), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
-                ' cancel any active simulation
-                StopSimulation()
-
-                ' give MIDETRA communicate back the connection!
-                ICommunication.closeConnection()
+                ' cancel any active simulation; a started stop gives back the connection once it
+                ' has finished. A pending value write refuses the stop, so the panel stays open.
+                If Not StopSimulation() Then
+                    If m_State = eState.SetSimulationValue Then
+                        Return False
+                    End If
+                    ' give MIDETRA communicate back the connection!
+                    If m_ConnectionState And m_State <> eState.StopSimulation Then
+                        ICommunication.closeConnection()
+                    End If
+                End If
                 FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 0
 
                 RaiseUpdateDataEvent()
