@@ -29,7 +29,9 @@ Public Class CSimulationButton
 
     Private Sub UpdateCtrl()
 
+        Dim oldImage As Image = Me.PictureBox1.Image
         Me.PictureBox1.Image = My.Resources.SimButton
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
         ' The caption is drawn into the image itself, so every caption or Enabled change repaints
         ' the whole image here.
@@ -50,6 +52,11 @@ Public Class CSimulationButton
         End If
 
         g.DrawString(m_Text, fnt, brush, rect, frmt)
+
+        brush.Dispose()
+        frmt.Dispose()
+        fnt.Dispose()
+        g.Dispose()
 
         If Me.Enabled = True Then
             Me.Cursor = System.Windows.Forms.Cursors.Hand
@@ -83,6 +90,8 @@ Public Class CSimulationButton
 
     Private Sub CSimulationButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Resizing always snaps back to the image size, so the control cannot be stretched.
-        Me.Size = My.Resources.SimButton.Size
+        Using bmp As Bitmap = My.Resources.SimButton
+            Me.Size = bmp.Size
+        End Using
     End Sub
 End Class
