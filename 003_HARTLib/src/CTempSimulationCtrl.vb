@@ -29,9 +29,6 @@ Partial Friend Class CTempSimulationCtrl
     ''' </summary>
     Private Sub MyInitialize()
         Dim value As Double
-        ' Uses the limits as they stand when this line runs, before the defaults below are
-        ' assigned.
-        value = LowerTransducerLimit + (UpperTransducerLimit - LowerTransducerLimit) / 100 * tbr_SimulationValue.Value
 
         Me.BackColor = JALDETO.GUI.CStyleGuideColors.COLOR_BACK_APP_AREA
 
@@ -44,6 +41,9 @@ Partial Friend Class CTempSimulationCtrl
         m_UnitCode = 0
         m_UnitClass = 0
         m_SimulationValue = 0
+
+        ' Uses the default limits assigned above.
+        value = LowerTransducerLimit + (UpperTransducerLimit - LowerTransducerLimit) / 100 * tbr_SimulationValue.Value
 
 
         ' "0.###" shows at most three decimals and drops trailing zeros, e.g. 12.3456 gives
@@ -181,11 +181,20 @@ Partial Friend Class CTempSimulationCtrl
     End Sub
 
     ''' <summary>
-    ''' Raised only when the mouse is released, so a drag produces one notification. Keyboard
-    ''' changes to the slider never raise it.
+    ''' Raised when the mouse is released, so a drag produces one notification. Wheel and
+    ''' key changes to the slider raise it too.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbr_SimulationValue.KeyUp
+        RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    ' The slider raises MouseWheel before it moves, so the value is announced afterwards.
+    Private Sub tbr_SimulationValue_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseWheel
+        BeginInvoke(New MethodInvoker(Sub() RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)))
     End Sub
 
     Private Sub tbr_SimulationValue_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.ValueChanged
