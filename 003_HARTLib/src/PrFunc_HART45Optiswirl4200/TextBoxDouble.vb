@@ -89,7 +89,7 @@ Public Class TextBoxDouble
         End Try
 
         Dim dVal As Double = 0.0
-        If Double.TryParse(Text, dVal) Then
+        If Double.TryParse(Text, dVal) OrElse Text = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NegativeSign Then
             lastText = Text
         Else
             Text = lastText
