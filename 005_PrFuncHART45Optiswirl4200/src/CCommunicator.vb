@@ -734,18 +734,18 @@ Public Class CCommunicator
             ' Blocks the thread that delivered the event for half a second before the connection
             ' is aborted and closed.
             System.Threading.Thread.Sleep(500)
-            ' Only the configuration and measurement stages cancel the read and raise
-            ' CommunicationError. In any other state the event only sets m_HasError, which stays
-            ' True until CancelCommunication runs.
+            ' Every read stage cancels the read and raises CommunicationError. In any other
+            ' state the event only sets m_HasError, which stays True until CancelCommunication
+            ' runs.
             Select Case Me.m_CurrentState
                 Case CommState.ReadConfigDataAndStatus
                     CancelCommunication()
                     Me.m_CurrentState = CommState.WaitingForAction
 
-                    ' The message text is the same for both stages, so a handler cannot tell from
+                    ' The message text is the same for all stages, so a handler cannot tell from
                     ' it which stage failed.
                     RaiseEvent CommunicationError(Me, "ErrorAsyncEvent")
-                Case CommState.ReadMeasurementValues
+                Case CommState.ReadMeasurementValues, CommState.ReadExtendedDeviceStatus
                     CancelCommunication()
                     Me.m_CurrentState = CommState.WaitingForAction
 
