@@ -84,6 +84,7 @@ Partial Friend Class CIOSimulation
         Else
             ' ResetPort is accepted only from ReadyToSetSimulationValue. In any other state it
             ' returns False and sends nothing.
+            m_StartSim = False
             ResetPort()
             ButtonState = eButtonState.bsStart
             m_SimCtrl.SimulationEnabled = False
