@@ -42,14 +42,15 @@ Public Class CPVCLoadSave
         End If
 
         Try
-            If a_DataManager.GetLatestDataIndex() >= 0 Then a_DataManager.RemoveAllDataSynchronWithoutPath()
-
             Dim objects() As Object
-            Dim objFile As New FileStream(a_Filename, FileMode.Open)
-            Dim objFormatter As New BinaryFormatter()
+            Using objFile As New FileStream(a_Filename, FileMode.Open)
+                Dim objFormatter As New BinaryFormatter()
 
-            objects = objFormatter.Deserialize(objFile)
-            objFile.Close()
+                objects = objFormatter.Deserialize(objFile)
+                objFile.Close()
+            End Using
+
+            If a_DataManager.GetLatestDataIndex() >= 0 Then a_DataManager.RemoveAllDataSynchronWithoutPath()
             a_DataManager.AddNewData(objects)
 
         Catch ex As Exception
@@ -87,22 +88,23 @@ Public Class CPVCLoadSave
         Try
             Select Case a_FilterIndex
                 Case -1, 1
-                    Dim objFile As New FileStream(a_Filename, FileMode.OpenOrCreate)
-                    Dim objFormatter As New BinaryFormatter()
-                    Dim o(-1) As Object
-                    For i As Integer = 0 To a_DataManager.GetLatestDataIndex()
-                        ReDim Preserve o(UBound(o) + 1)
-                        o(UBound(o)) = a_DataManager.GetDataByIndex(i)
-                    Next
-                    objFormatter.Serialize(objFile, o)
-                    objFile.Close()
+                    Using objFile As New FileStream(a_Filename, FileMode.Create)
+                        Dim objFormatter As New BinaryFormatter()
+                        Dim o(-1) As Object
+                        For i As Integer = 0 To a_DataManager.GetLatestDataIndex()
+                            ReDim Preserve o(UBound(o) + 1)
+                            o(UBound(o)) = a_DataManager.GetDataByIndex(i)
+                        Next
+                        objFormatter.Serialize(objFile, o)
+                        objFile.Close()
+                    End Using
 
                 Case 2 'CSV
 
                     Dim table As DataTable
 
                     table = GetMeasurementValueTable(a_DataManager)
-                    ExportToCsv(table, a_Filename)
+                    If Not ExportToCsv(table, a_Filename) Then Throw New IOException("CSV export failed.")
 
             End Select
         Catch ex As Exception
@@ -229,14 +231,17 @@ Public Class CPVCLoadSave
             '						Datei öffnen oder anlegen
             '===================================================
             fs = New FileStream(a_FileName, FileMode.Create)
-            swFile = New StreamWriter(fs)
+            Try
+                swFile = New StreamWriter(fs)
 
-            For i As Int32 = 0 To UBound(a_Lines)
-                swFile.WriteLine(a_Lines(i))
-            Next
+                For i As Int32 = 0 To UBound(a_Lines)
+                    swFile.WriteLine(a_Lines(i))
+                Next
 
-            swFile.Close()
-            fs.Close()
+                swFile.Close()
+            Finally
+                fs.Close()
+            End Try
             Return True
 
         Catch Ex As Exception
