@@ -445,7 +445,9 @@ Partial Friend Class CSimBaseComm
             If AppEnvironment.ShowMessage(messageID, titleID, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = MsgBoxResult.Yes Then
                 ' The reset write is only started here. The dialog closes without waiting for it
                 ' to complete.
-                ResetPort()
+                If Not ResetPort() AndAlso m_State <> eState.Instanced AndAlso m_State <> eState.ResetPort Then
+                    ICommunication.closeConnection()
+                End If
                 FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = SUPPRESS_FRAME_MESSAGES_INACTIVE
                 RaiseUpdateDataEvent()
                 MyBase.Close()
