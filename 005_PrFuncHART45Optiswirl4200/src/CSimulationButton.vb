@@ -39,7 +39,9 @@ Friend Class CSimulationButton
     Private Sub UpdateCtrl()
 
         ' Each redraw starts from the resource image, then paints the text into it.
+        Dim oldImage As System.Drawing.Image = PictureBox1.Image
         PictureBox1.Image = My.Resources.SimButton
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
         Dim g As System.Drawing.Graphics
         Dim fnt As System.Drawing.Font
@@ -60,6 +62,10 @@ Friend Class CSimulationButton
             brush = New System.Drawing.SolidBrush(System.Drawing.Color.LightGray)
         End If
         g.DrawString(m_Text, fnt, brush, rec, sf)
+        g.Dispose()
+        fnt.Dispose()
+        brush.Dispose()
+        sf.Dispose()
 
         If Me.Enabled Then
             Me.Cursor = System.Windows.Forms.Cursors.Hand
@@ -108,7 +114,9 @@ Friend Class CSimulationButton
     ''' </summary>
     Private Sub CSimulationButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
-        Me.Size = My.Resources.SimButton.Size
+        Using bmp As System.Drawing.Image = My.Resources.SimButton
+            Me.Size = bmp.Size
+        End Using
 
     End Sub
 
