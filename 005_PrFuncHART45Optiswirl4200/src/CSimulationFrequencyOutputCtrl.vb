@@ -147,7 +147,7 @@ Friend Class CSimulationFrequencyOutputCtrl
 	End Sub
 
 	Private Sub tbx_ValueFrequency_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_ValueFrequency.KeyDown
-		If (e.KeyCode = Keys.Enter) Then
+		If (e.KeyCode = Keys.Enter) AndAlso btn_SetValue.Enabled Then
 			' Enter takes the same validation path as the button. The handler ignores its sender
 			' and event arguments, so passing Nothing is fine.
 			btn_SetValue_Click(Nothing, Nothing)
