@@ -105,6 +105,7 @@ Public Class CPVCDensity
             'This adds Values(1 Value for each trend at one time)
             'to CTrendCurve
             m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {trendData.MeasurementValues.DensityValue})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             'Set the AutoScale(Y-Axis) of the trend graph automatically.
             'If we add any value the Y-Axis will be checked if the new values
             'are inside the scaled Y-axis and if not, then the axis will be scaled
@@ -129,14 +130,15 @@ Public Class CPVCDensity
         'this will be called when a new data/time stamp has been chosen by the main window
         If m_StorageManager.GetCurrentIndex = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
             'First update the trend curve with new points
-            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
+            If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
                 Dim tmpData As CTrendData
                 ' Adds only the stored records the curve does not yet hold. For example, with 10
-                ' points plotted and a latest index of 14, indices 10 to 14 are added, which is
+                ' indexes loaded and a latest index of 14, indices 10 to 14 are added, which is
                 ' five points.
-                For i As Int32 = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                For i As Int32 = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                     ' Empty slots are skipped and add no point.
                     If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                         tmpData = DirectCast(m_StorageManager.GetDataByIndex(i), CTrendData)
@@ -153,6 +155,7 @@ Public Class CPVCDensity
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 Next
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             End If
 
             'Finally set the cursor to the correct position

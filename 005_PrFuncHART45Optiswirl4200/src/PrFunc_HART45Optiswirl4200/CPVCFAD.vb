@@ -86,6 +86,7 @@ Public Class CPVCFAD
 
                 ' Updates with no sample still move the scrollbar, but they add no point.
                 m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.FADValue})
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 m_TrendCtrl.AutoScale()
 
                 m_TrendCtrl.UnitText = GetUnitText(data.MeasurementValues.FADUnitCode)
@@ -105,11 +106,12 @@ Public Class CPVCFAD
             ' A current index of -1 means nothing is selected, so the chart is emptied.
             If m_StorageManager.GetCurrentIndex() = -1 Then
                 m_TrendCtrl.Clear()
+                m_LoadedIndexCount = 0
             Else
-                ' Chart point n is taken to be storage index n. Only the missing tail is appended.
-                ' For example, with Count 5 and latest index 7, indices 5, 6 and 7 are added.
-                If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                ' Only the storage indexes not yet loaded are appended. For example, with 5 indexes
+                ' loaded and latest index 7, indices 5, 6 and 7 are added.
+                If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+                    For i As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
                         If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
                             Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
@@ -120,6 +122,7 @@ Public Class CPVCFAD
                             m_TrendCtrl.YAxisText = "[UNIT]"
                         End If
                     Next i
+                    m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 End If
 
                 ' The cursor is placed only after the chart has caught up, so the index it points

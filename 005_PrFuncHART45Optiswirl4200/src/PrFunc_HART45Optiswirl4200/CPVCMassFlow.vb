@@ -57,6 +57,7 @@ Public Class CPVCMassFlow
             Dim data As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 
             m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.MassFlowValue})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
             m_TrendCtrl.AutoScale()
 
             m_TrendCtrl.UnitText = GetUnitText(data.MeasurementValues.MassFlowUnitCode)
@@ -70,11 +71,12 @@ Public Class CPVCMassFlow
     Public Overrides Sub UpdateToSpecialData()
         If m_StorageManager.GetCurrentIndex() = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
-            ' Chart point n is taken to be storage index n. Only indices from Count up to the
+            ' Only indices from m_LoadedIndexCount (indexes already loaded) up to the
             ' latest index are appended. Empty storage entries are skipped.
-            If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
-                For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+            If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+                For i As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
                     If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
                         Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
@@ -85,6 +87,7 @@ Public Class CPVCMassFlow
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 Next i
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
             End If
 
             ' The cursor follows the selected storage index.

@@ -89,6 +89,7 @@ Public Class CPVCPowerValues
 
                 ' The value order is gross, net, matching arrInfo.
                 m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.GrossPowerValue, data.MeasurementValues.NetPowerValue})
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 m_TrendCtrl.AutoScale()
 
                 ' The unit text comes only from the gross power unit code. Both curves share this
@@ -110,11 +111,12 @@ Public Class CPVCPowerValues
             ' A current index of -1 means nothing is selected, so the chart is cleared.
             If m_StorageManager.GetCurrentIndex() = -1 Then
                 m_TrendCtrl.Clear()
+                m_LoadedIndexCount = 0
             Else
-                ' Chart point n is taken to be storage index n. Only indices from Count up to the
+                ' Only indices from m_LoadedIndexCount (indexes already loaded) up to the
                 ' latest index are appended, each as a gross/net pair.
-                If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+                    For i As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
                         If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
                             Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
@@ -125,6 +127,7 @@ Public Class CPVCPowerValues
                             m_TrendCtrl.YAxisText = "[UNIT]"
                         End If
                     Next i
+                    m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 End If
 
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())

@@ -59,6 +59,7 @@ Public Class CPVCReynoldNo
             Dim data As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 
             m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.ReynoldsNoValue})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
             m_TrendCtrl.AutoScale()
 
             ' This is reset on every sample because SetLanguage writes "[UNIT]" to the axis.
@@ -73,11 +74,12 @@ Public Class CPVCReynoldNo
         ' A current index of -1 means nothing is selected, so the chart is cleared.
         If m_StorageManager.GetCurrentIndex() = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
-            ' Chart point n is taken to be storage index n. Only indices from Count up to the
+            ' Only indices from m_LoadedIndexCount (indexes already loaded) up to the
             ' latest index are appended. Empty storage entries are skipped.
-            If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
-                For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+            If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+                For i As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
                     If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
                         Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
@@ -88,6 +90,7 @@ Public Class CPVCReynoldNo
                         m_TrendCtrl.YAxisText = ""
                     End If
                 Next i
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
             End If
 
             m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())

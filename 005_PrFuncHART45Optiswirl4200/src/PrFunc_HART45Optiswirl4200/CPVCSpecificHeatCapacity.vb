@@ -82,6 +82,7 @@ Partial Public Class CPVCSpecificHeatCapacity
                 t_TrendData = m_StorageManager.GetLatestData
 
                 m_TrendCtrl.AddValues(t_TrendData.TimeStamp, New Double() {t_TrendData.MeasurementValues.SpecificHeatCapacityValue})
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
                 m_TrendCtrl.AutoScale()
                 m_TrendCtrl.UnitText = "J/(kg*K)"
                 m_TrendCtrl.YAxisText = "[UNIT]"
@@ -90,7 +91,7 @@ Partial Public Class CPVCSpecificHeatCapacity
             m_TrendCtrl.SetScrollbarToLastValue()
         Else
             ' Nothing is appended while invalid. Records skipped meanwhile can be added later by
-            ' UpdateToSpecialData, which starts at Count.
+            ' UpdateToSpecialData, which starts at the first index not yet loaded.
             SetValidState(False)
         End If
     End Sub
@@ -102,17 +103,18 @@ Partial Public Class CPVCSpecificHeatCapacity
             ' -1 means there is no current record, so the curve is emptied.
             If m_StorageManager.GetCurrentIndex = -1 Then
                 m_TrendCtrl.Clear()
+                m_LoadedIndexCount = 0
             Else
                 ' check if we need to add some values
-                If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
+                If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
                     'we need to add some data
                     ' idx = index of data in storage
                     Dim TrendData As CTrendData
                     Dim idx As Integer
 
-                    ' Count is taken as the storage index of the next record. Example: Count 10
-                    ' and latest index 12 append three points.
-                    For idx = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    ' m_LoadedIndexCount is the storage index of the next record. Example: 10
+                    ' indexes loaded and latest index 12 append three points.
+                    For idx = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                         If Not m_StorageManager.GetDataByIndex(idx) Is Nothing Then
                             TrendData = m_StorageManager.GetDataByIndex(idx)
                             m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {TrendData.MeasurementValues.SpecificHeatCapacityValue})
@@ -121,6 +123,7 @@ Partial Public Class CPVCSpecificHeatCapacity
                             m_TrendCtrl.YAxisText = "[UNIT]"
                         End If
                     Next
+                    m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
                 End If
 
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)

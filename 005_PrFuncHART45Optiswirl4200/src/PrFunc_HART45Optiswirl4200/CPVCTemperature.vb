@@ -89,6 +89,7 @@ Partial Public Class CPVCTemperature
             ' each record. Only the visibility of curve 2 changes.
             m_TrendCtrl.AddValues(t_TrendData.TimeStamp, New Double() {t_TrendData.MeasurementValues.Temp1Value, _
                               t_TrendData.MeasurementValues.Temp2Value})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
 
             m_TrendCtrl.AutoScale()
             ' The axis unit comes from temperature 1 only. Temperature 2 is drawn against it
@@ -114,17 +115,18 @@ Partial Public Class CPVCTemperature
         ' -1 means there is no current record, so both curves are emptied.
         If m_StorageManager.GetCurrentIndex = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
             ' check if we need to add some values
-            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
+            If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
                 'we need to add some data
                 ' idx = index of data in storage
                 Dim TrendData As CTrendData
                 Dim idx As Integer
 
-                ' Appends storage records from index Count up to the latest. Example: Count 3 and
-                ' latest index 4 add records 3 and 4.
-                For idx = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                ' Appends storage records from index m_LoadedIndexCount up to the latest. Example:
+                ' 3 indexes loaded and latest index 4 add records 3 and 4.
+                For idx = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                     If Not m_StorageManager.GetDataByIndex(idx) Is Nothing Then
                         TrendData = m_StorageManager.GetDataByIndex(idx)
 
@@ -143,6 +145,7 @@ Partial Public Class CPVCTemperature
                         End If
                     End If
                 Next
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
 
             End If
 

@@ -81,6 +81,7 @@ Partial Public Class CPVCVelocity
             t_TrendData = m_StorageManager.GetLatestData
 
             m_TrendCtrl.AddValues(t_TrendData.TimeStamp, New Double() {t_TrendData.MeasurementValues.VelocityValue})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             m_TrendCtrl.AutoScale()
             ' The unit follows each record's unit code, so a unit change relabels the axis for
             ' earlier points too, without converting them.
@@ -97,18 +98,19 @@ Partial Public Class CPVCVelocity
         ' -1 means there is no current record, so the curve is emptied.
         If m_StorageManager.GetCurrentIndex = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
             ' check if we need to add some values
-            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
+            If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
                 'we need to add some data
                 ' idx = index of data in storage
                 Dim TrendData As CTrendData
                 Dim idx As Integer
 
-                ' Count is taken as the storage index of the next record to add. Example: Count 5
-                ' and latest index 8 append records 5 to 8, which is four points. A missing record
-                ' is skipped without adding a point.
-                For idx = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                ' m_LoadedIndexCount is the storage index of the next record to add. Example: 5
+                ' indexes loaded and latest index 8 append records 5 to 8, which is four points. A
+                ' missing record is skipped without adding a point.
+                For idx = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                     If Not m_StorageManager.GetDataByIndex(idx) Is Nothing Then
                         TrendData = m_StorageManager.GetDataByIndex(idx)
                         m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {TrendData.MeasurementValues.VelocityValue})
@@ -117,6 +119,7 @@ Partial Public Class CPVCVelocity
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 Next
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             End If
 
             m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)

@@ -20,6 +20,8 @@ Public Class CPVCVolumeFlowTrend
 
     Protected m_TrendCtrl As CTrendCurve
     Protected m_StorageManager As IDataManager
+    ' Number of storage indexes already read into the curve, empty slots included.
+    Protected m_LoadedIndexCount As Int32
     Protected m_ControlName As String = "Volume flow"
     Private m_ConfigCtrlName As String = "Configuration"
     Private m_GroupName As String = "Device Variables"
@@ -172,6 +174,7 @@ Public Class CPVCVolumeFlowTrend
 		If Not m_StorageManager.GetLatestData Is Nothing Then
 			Dim theData As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 			m_TrendCtrl.AddValues(theData.TimeStamp, New Double() {theData.MeasurementValues.VolumeFlowValue})
+			m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
 			m_TrendCtrl.AutoScale()
 			' The unit is read from every record, so a unit change on the device is reflected on
 			' the next value.
@@ -200,11 +203,12 @@ Public Class CPVCVolumeFlowTrend
     Public Overridable Sub UpdateToSpecialData() Implements ITrendControl.UpdateToSpecialData
 		If m_StorageManager.GetCurrentIndex() = -1 Then
 			m_TrendCtrl.Clear()
+			m_LoadedIndexCount = 0
 		Else
-			' Indexes are zero-based, so latest index + 1 is the stored count. Example: curve
-			' count 3, latest index 5 appends indexes 3, 4 and 5.
-			If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
-				For i As Int32 = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+			' Indexes are zero-based, so latest index + 1 is the stored count. Example: 3 indexes
+			' loaded, latest index 5 appends indexes 3, 4 and 5.
+			If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
+				For i As Int32 = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
 					' Empty slots are skipped and add no point.
 					If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
 						Dim theData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
@@ -214,6 +218,7 @@ Public Class CPVCVolumeFlowTrend
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
 				Next
+				m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
 			End If
 
 			m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)

@@ -66,6 +66,7 @@ Partial Public Class CPVCVortexFrequency
         If Not m_StorageManager.GetLatestData Is Nothing Then
             Dim theData As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
             m_TrendCtrl.AddValues(theData.TimeStamp, New Double() {theData.MeasurementValues.VortexFreqValue})
+            m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(theData.MeasurementValues.VortexFreqUnitCode)
             m_TrendCtrl.YAxisText = "[UNIT]"
@@ -77,9 +78,10 @@ Partial Public Class CPVCVortexFrequency
     Public Overrides Sub UpdateToSpecialData()
         If m_StorageManager.GetCurrentIndex() = -1 Then
             m_TrendCtrl.Clear()
+            m_LoadedIndexCount = 0
         Else
-            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
-                For i As Int32 = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+            If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
+                For i As Int32 = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                     If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                         Dim theData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                         m_TrendCtrl.AddValues(theData.TimeStamp, New Double() {theData.MeasurementValues.VortexFreqValue})
@@ -88,6 +90,7 @@ Partial Public Class CPVCVortexFrequency
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 Next
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
             End If
 
             m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex)

@@ -123,6 +123,7 @@ Public Class CPVCNormVolumeFlow
                 Dim data As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 
                 m_TrendCtrl.AddValues(data.TimeStamp, New Double() {data.MeasurementValues.NormVolumeFlowValue})
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 m_TrendCtrl.AutoScale()
 
                 m_TrendCtrl.UnitText = GetUnitText(data.MeasurementValues.NormVolumeFlowUnitCode)
@@ -165,11 +166,12 @@ Public Class CPVCNormVolumeFlow
             ' A current index of -1 means nothing is selected, so the chart is cleared.
             If m_StorageManager.GetCurrentIndex() = -1 Then
                 m_TrendCtrl.Clear()
+                m_LoadedIndexCount = 0
             Else
-                ' Chart point n is taken to be storage index n. Only the missing tail is appended.
-                ' For example, with Count 3 and latest index 4, indices 3 and 4 are added.
-                If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                ' Only the storage indexes not yet loaded are appended. For example, with 3 indexes
+                ' loaded and latest index 4, indices 3 and 4 are added.
+                If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+                    For i As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
                         If m_StorageManager.GetDataByIndex(i) IsNot Nothing Then
                             Dim data As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
@@ -180,6 +182,7 @@ Public Class CPVCNormVolumeFlow
                             m_TrendCtrl.YAxisText = "[UNIT]"
                         End If
                     Next i
+                    m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
                 End If
 
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())

@@ -16,6 +16,8 @@ Public Class ErrorTracking
 #Region "Variables"
   Private m_TrendControl As CErrorTrend
   Private m_StorageManager As IDataManager
+  ' Number of storage indexes already read into the curve, empty slots included.
+  Private m_LoadedIndexCount As Int32
   Private m_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator = Nothing
   Private m_GroupName As String = "Trend Graphs"
   Private m_ControlName As String = "Error Tracking" 
@@ -182,6 +184,7 @@ Public Class ErrorTracking
     If m_StorageManager.GetLatestData IsNot Nothing Then
       Dim l_Data As CTrendData = m_StorageManager.GetLatestData
       m_TrendControl.AddValues(l_Data.TimeStamp, GetDiagnosisStatusFlags(l_Data.ErrorData), True)
+      m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
     End If
     m_TrendControl.SetScrollbarToLastValue()
   End Sub
@@ -199,19 +202,21 @@ Public Class ErrorTracking
     ' was already set.
     If m_StorageManager.GetCurrentIndex() = -1 Then
       m_TrendControl.Clear()
+      m_LoadedIndexCount = 0
       If m_Translator IsNot Nothing Then
         Me.SetLanguage(m_Translator)
       End If
     Else
-      ' Only storage indexes past those already charted are appended, which assumes Count tracks
-      ' the stored indexes one to one.
-      If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendControl.Count Then
-        For index As Integer = m_TrendControl.Count To m_StorageManager.GetLatestDataIndex()
+      ' Only storage indexes past those already loaded are appended. m_LoadedIndexCount tracks
+      ' the stored indexes one to one, empty slots included.
+      If m_StorageManager.GetLatestDataIndex() + 1 > m_LoadedIndexCount Then
+        For index As Integer = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex()
             If m_StorageManager.GetDataByIndex(index) IsNot Nothing Then
                 Dim l_TrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 m_TrendControl.AddValues(l_TrendData.TimeStamp, GetDiagnosisStatusFlags(l_TrendData.ErrorData), True)
             End If
         Next
+        m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex() + 1
       End If
       m_TrendControl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
     End If
