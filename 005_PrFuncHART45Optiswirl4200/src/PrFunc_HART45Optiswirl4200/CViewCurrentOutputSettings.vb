@@ -56,13 +56,13 @@ Namespace PrFunc_HART45Optiswirl4200
     End Sub
 
     Private Sub MyInitialize()
-      lbl_Headline.Text = Me.FunctionArguments(PARAM_TEXT_HEADLINE).Value
       lbl_Headline.BackColor = JALDETO.GUI.CStyleGuideColors.COLOR_BACK_ORIENTATION
       ' The dictionary is added before SetLanguage so the translation can find this plug-in's
       ' entries.
       Me.Translator.AddDictionaryFile("PrFunc_Optiswirl4200")
       ' SetLanguage also reapplies the chart settings through SetCurrentOutputSettings.
       Me.SetLanguage(AppEnvironment.Language)
+      lbl_Headline.Text = Me.FunctionArguments(PARAM_TEXT_HEADLINE).Value
       CreateControls()
       CenterChartControl()
       SetCurrentOutputSettings()
