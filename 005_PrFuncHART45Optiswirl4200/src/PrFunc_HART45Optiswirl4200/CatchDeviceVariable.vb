@@ -470,6 +470,9 @@ Public Class CatchDeviceVariable
 
         ' Each My.Resources access returns a new bitmap, so the text is drawn on a fresh
         ' background and a language change does not overlay the old label.
+        If m_LoadImage_Graphics IsNot Nothing Then m_LoadImage_Graphics.Dispose()
+        If m_LoadImage_Font IsNot Nothing Then m_LoadImage_Font.Dispose()
+        If m_LoadImage_StrFormat IsNot Nothing Then m_LoadImage_StrFormat.Dispose()
         m_LoadImage_Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
 
         ' create transparent background image
@@ -485,7 +488,9 @@ Public Class CatchDeviceVariable
         m_LoadImage_StrFormat.Alignment = StringAlignment.Near
 
         ' draw text to graphics object / image
-        m_LoadImage_Graphics.DrawString(Me.Translator.GetEntry("BTN_LOAD"), m_LoadImage_Font, New SolidBrush(System.Drawing.Color.Black), New Rectangle(BUTTON_TEXT_MARGIN_LEFT, BUTTON_TEXT_MARGIN_TOP, PictureBox1.Width, PictureBox1.Height), m_LoadImage_StrFormat)
+        Using textBrush As New SolidBrush(System.Drawing.Color.Black)
+            m_LoadImage_Graphics.DrawString(Me.Translator.GetEntry("BTN_LOAD"), m_LoadImage_Font, textBrush, New Rectangle(BUTTON_TEXT_MARGIN_LEFT, BUTTON_TEXT_MARGIN_TOP, PictureBox1.Width, PictureBox1.Height), m_LoadImage_StrFormat)
+        End Using
 
         ' assign new image to picturebox
         If m_LoadButtonPressed Then
@@ -561,6 +566,9 @@ Public Class CatchDeviceVariable
 
     Public Sub setLanguageWriteButton(ByVal a_strLanguage As String)
 
+        If m_StoreImage_Graphics IsNot Nothing Then m_StoreImage_Graphics.Dispose()
+        If m_StoreImage_Font IsNot Nothing Then m_StoreImage_Font.Dispose()
+        If m_StoreImage_StrFormat IsNot Nothing Then m_StoreImage_StrFormat.Dispose()
         m_StoreImage_Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
 
         ' create transparent background image
@@ -574,7 +582,9 @@ Public Class CatchDeviceVariable
         m_StoreImage_StrFormat.Alignment = StringAlignment.Near
 
         ' draw text to graphics object / image
-        m_StoreImage_Graphics.DrawString(Me.Translator.GetEntry("BTN_STORE"), m_StoreImage_Font, New SolidBrush(System.Drawing.Color.Black), New Rectangle(BUTTON_TEXT_MARGIN_LEFT, BUTTON_TEXT_MARGIN_TOP, PictureBox2.Width, PictureBox2.Height), m_StoreImage_StrFormat)
+        Using textBrush As New SolidBrush(System.Drawing.Color.Black)
+            m_StoreImage_Graphics.DrawString(Me.Translator.GetEntry("BTN_STORE"), m_StoreImage_Font, textBrush, New Rectangle(BUTTON_TEXT_MARGIN_LEFT, BUTTON_TEXT_MARGIN_TOP, PictureBox2.Width, PictureBox2.Height), m_StoreImage_StrFormat)
+        End Using
 
 
         ' assign new image to picturebox
