@@ -317,6 +317,7 @@ Public Class ClusterChecks
                     ListBoxParametersToCheck.Items.Add(Me.FunctionArguments(i).HelpID & "  " & Me.FunctionArguments(i).Name)
                     i = i + 1
                 End While
+                Continue While
             End If
             i = i + 1
         End While
