@@ -106,10 +106,11 @@ Public Class ElectronicRevision
       'get Electronic Revision from the string
       hartRevision = firmwareRev
       hartRevision = CutString(hartRevision, "  ")
-      ' In Visual Basic "\n" is the two characters backslash and n, not a line break. The line
-      ' break is cut on the next line.
+      ' In Visual Basic "\n" is the two characters backslash and n, not a line break. Line
+      ' breaks are cut on the next lines.
       hartRevision = CutString(hartRevision, "\n")
       hartRevision = CutString(hartRevision, CR)
+      hartRevision = CutString(hartRevision, vbLf)
       '    The following section controls for non-numeral characters 
       '    that can legally appear in the revision string, and any
       '    spacing characters that may appear in revision string.
