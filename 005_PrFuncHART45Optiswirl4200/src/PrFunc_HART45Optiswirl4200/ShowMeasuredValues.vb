@@ -95,7 +95,7 @@ Namespace PrFunc_HART45Optiswirl4200
         ''' <param name="a_args">The array of arguments that should be displayed.</param>
         Public Sub InitializeAdditional(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
-            m_Translator = New JALDETO.GUI.CJaldetoPrivateGUITranslator(m_env)
+            m_Translator = New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_env)
             m_Translator.AddDictionaryFile("PrFunc_Optiswirl4200")
             m_Translator.AddDictionaryFile("DTMDataModel")
 
