@@ -160,6 +160,9 @@ Namespace PrFunc_HART45Optiswirl4200
         form.DrawLine(myPen, topHrz1, topHrz2)
         form.DrawLine(myPen, lowerHrz1, lowerHrz2)
 
+        form.Dispose()
+        myPen.Dispose()
+
         Return a_image
     End Function
 
