@@ -59,7 +59,7 @@ Public Class TextBoxDouble
         Catch ex As Exception
         End Try
         Dim ocheck As Double = 0
-        If Double.TryParse(Me.Text, ocheck) Then
+        If Double.TryParse(Me.Text, ocheck) OrElse Me.Text = CultureInfo.CurrentCulture.NumberFormat.NegativeSign Then
             lastText = Me.Text
         Else
             ' The box reverts to the last parseable text, and the caret steps back one place for
