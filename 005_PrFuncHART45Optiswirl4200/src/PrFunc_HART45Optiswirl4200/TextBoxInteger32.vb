@@ -35,14 +35,14 @@ Public Class TextBoxInteger32
     End Function
 
     Private Sub TestChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.TextChanged
-        If Me.Text = "" Then
+        If Me.Text = "" OrElse Me.Text = "-" Then
             lastText = Me.Text
             Return
         End If
         Dim selS As Integer = Me.SelectionStart
         Dim selL As Integer = Me.SelectionLength
         Dim ocheck As Integer = 0
-        ' Only text that parses as Int32 is kept. Anything else restores lastText.
+        ' Apart from empty text or a lone minus sign, only text that parses as Int32 is kept. Anything else restores lastText.
         If Integer.TryParse(Me.Text, ocheck) Then
             lastText = Me.Text
         Else
