@@ -408,6 +408,7 @@ Partial Public Class TwoPointCalibrateCurrentInForService
 
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 ResetStateMashineWithError()
+                Return
             End If
             CreateCommunication_CheckIfFunctionTerminatingRunning()
         ElseIf m_Arguments.functionState.IntValue = 0 Then
@@ -502,10 +503,10 @@ Partial Public Class TwoPointCalibrateCurrentInForService
 
 #Region "Abort the device control communication"
     ''' <summary>
-    ''' The wait counter is not reset here, so waits in this phase add to those counted while
-    ''' starting the calibration.
+    ''' The wait counter is reset here, so waits in this phase get a fresh budget of their own.
     ''' </summary>
     Public Sub AbortDeviceControlCommunication()
+        m_StepsWaitedForFunctionTermination = -1
         AbortCommunication_CheckIfFunctionIsRunning()
     End Sub
 
@@ -546,6 +547,7 @@ Partial Public Class TwoPointCalibrateCurrentInForService
 
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 ResetStateMashineWithError()
+                Return
             End If
             AbortCommunication_CheckIfFunctionIsRunning()
         Else
@@ -598,6 +600,7 @@ Partial Public Class TwoPointCalibrateCurrentInForService
 
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 ResetStateMashineWithError()
+                Return
             End If
             AbortCommunication_CheckFunctionResetState()
         Else
