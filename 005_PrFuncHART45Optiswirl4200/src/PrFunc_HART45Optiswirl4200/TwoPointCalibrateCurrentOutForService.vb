@@ -469,6 +469,7 @@ Partial Public Class TwoPointCalibrateCurrentOutForService
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 'we have already waited for a considerable amount of time 
                 ResetStateMashineWithError()
+                Exit Sub
             End If
             'Check again for function if it has terminated
             CreateCommunication_CheckIfFunctionTerminatingRunning()
@@ -571,6 +572,7 @@ Partial Public Class TwoPointCalibrateCurrentOutForService
     End Sub
 
     Public Sub AbortDeviceControlCommunication()
+        m_StepsWaitedForFunctionTermination = -1
         AbortCommunication_CheckIfFunctionIsRunning()
     End Sub
 
@@ -612,6 +614,7 @@ Partial Public Class TwoPointCalibrateCurrentOutForService
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 'We have already waited for a considerable amount of time 
                 ResetStateMashineWithError()
+                Exit Sub
             End If
             AbortCommunication_CheckIfFunctionIsRunning()
         Else
@@ -665,6 +668,7 @@ Partial Public Class TwoPointCalibrateCurrentOutForService
             If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
                 'We have already waited for a considerable amount of time 
                 ResetStateMashineWithError()
+                Exit Sub
             End If
             AbortCommunication_CheckFunctionResetState()
         Else
