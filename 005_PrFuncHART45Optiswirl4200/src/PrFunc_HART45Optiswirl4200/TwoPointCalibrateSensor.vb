@@ -195,8 +195,8 @@ Public Class TwoPointCalibrateSensor
                 Application.DoEvents()
             End While
 
-            ' This counter is not reset on the abort path, so these waits use up whatever budget
-            ' the start-up path left over.
+            ' This counter is reset when the abort path starts, so these waits get a fresh budget
+            ' of their own.
             m_StepsWaitedForFunctionTermination = m_StepsWaitedForFunctionTermination + 1
             If m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION Then
                 ResetStateMashineWithError()
@@ -684,6 +684,7 @@ Public Class TwoPointCalibrateSensor
         '==================
         'Required in order to terminate a running Function (if not already terminated )
         '==================
+        m_StepsWaitedForFunctionTermination = -1
         AbortCommunication_CheckIfFunctionIsRunning()
     End Sub
 
