@@ -116,8 +116,9 @@ Public Class UserLevelChangePassword
         LabelPasswordConfirmation.Text = Me.Translator.GetEntry(m_Arguments.m_LabelConformationPassword.Value)
         ButtonChangePassword.Text = Me.Translator.GetEntry(m_Arguments.m_ButtonText.Value)
 
-        ' Rebuilding the list drops the selection. The add order below must keep index equal to
-        ' value, because the level is shown by index.
+        ' Rebuilding the list drops the selection, so it is restored after the adds. The add order
+        ' below must keep index equal to value, because the level is shown by index.
+        Dim selectedIndex As Integer = ComboBoxCurrentUserLevel.SelectedIndex
         ComboBoxCurrentUserLevel.Items.Clear()
 
         Dim itemUser As New ComboBoxItem
@@ -150,6 +151,7 @@ Public Class UserLevelChangePassword
         ComboBoxCurrentUserLevel.Items.Add(itemExpert)
         ComboBoxCurrentUserLevel.Items.Add(itemService)
         ComboBoxCurrentUserLevel.Items.Add(itemFactory)
+        ComboBoxCurrentUserLevel.SelectedIndex = selectedIndex
 
         ' Clearing first keeps repeated language changes from stacking tooltips. 15000 ms keeps
         ' the help text up for 15 seconds.
