@@ -172,8 +172,10 @@ Public Class UserLevelLoginFunction
         ButtonSetNewUserLevel.Text = Me.Translator.GetEntry(m_Arguments.m_ButtonText.Value)
 
 
-        ' Rebuilding the lists drops the current selection in both combo boxes. Both lists share
-        ' the same item objects.
+        ' Rebuilding the lists drops the current selection in both combo boxes, so it is restored
+        ' after the adds. Both lists share the same item objects.
+        Dim currentIndex As Integer = ComboBoxCurrentUserLevel.SelectedIndex
+        Dim newIndex As Integer = ComboBoxNewUserLevel.SelectedIndex
         ComboBoxCurrentUserLevel.Items.Clear()
         ComboBoxNewUserLevel.Items.Clear()
         Dim l_user As New ComboBoxItem
@@ -210,6 +212,8 @@ Public Class UserLevelLoginFunction
         ComboBoxNewUserLevel.Items.Add(l_expert)
         ComboBoxNewUserLevel.Items.Add(l_service)
         ComboBoxNewUserLevel.Items.Add(l_factory)
+        ComboBoxCurrentUserLevel.SelectedIndex = currentIndex
+        ComboBoxNewUserLevel.SelectedIndex = newIndex
 
         m_requestFullDownloadText = Me.Translator.GetEntry("TXT_USER_QUESTION_FULL_DOWNLOAD")
 
@@ -262,6 +266,7 @@ Public Class UserLevelLoginFunction
             WriteToDevice(l_args)
         Catch ex As Exception
             SetStateToInitial()
+            Me.AppEnvironment.ShowMessage(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
     End Sub
 
@@ -313,7 +318,7 @@ Public Class UserLevelLoginFunction
         ElseIf (m_MyState = MyState.ReReadingCurrentUserLevelSelection) Then
             ComboBoxCurrentUserLevel.SelectedIndex = m_Arguments.m_CurrentUserLevel.IntValue
             ' A message appears only when the reread level differs from the level captured by the
-            ' initial read. The values 0 to 4 are unique, so the loop shows it at most once.
+            ' previous read. The values 0 to 4 are unique, so the loop shows it at most once.
             If (Not m_UserLevelBefore = ComboBoxCurrentUserLevel.SelectedIndex) Then
                 For num As Integer = 0 To (ComboBoxCurrentUserLevel.Items.Count - 1)
                     If (CType(ComboBoxCurrentUserLevel.Items(num), ComboBoxItem).value = ComboBoxCurrentUserLevel.SelectedIndex) Then
@@ -322,6 +327,7 @@ Public Class UserLevelLoginFunction
                     End If
                 Next
             End If
+            m_UserLevelBefore = ComboBoxCurrentUserLevel.SelectedIndex
             ' The state is set before raising the event so that the
             ' UpdateDataFromExternalControlFinished handler takes the full-download question
             ' branch.
