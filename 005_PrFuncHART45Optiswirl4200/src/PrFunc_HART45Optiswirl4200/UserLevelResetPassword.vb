@@ -181,6 +181,7 @@ Partial Public Class UserLevelResetPassword
         ButtonResetPassword.Text = Me.Translator.GetEntry(m_Arguments.m_ButtonText.Value)
 
         'add elements to the combox 
+        Dim selectedIndex As Integer = ComboBoxCurrentUserLevel.SelectedIndex
         ComboBoxCurrentUserLevel.Items.Clear()
 
         ' Each item value matches its position in the list (0 to 4), because the device level is
@@ -215,6 +216,7 @@ Partial Public Class UserLevelResetPassword
         ComboBoxCurrentUserLevel.Items.Add(l_cboItemUserLevelExpert)
         ComboBoxCurrentUserLevel.Items.Add(l_cboItemUserLevelService)
         ComboBoxCurrentUserLevel.Items.Add(l_cboItemUserLevelFactory)
+        ComboBoxCurrentUserLevel.SelectedIndex = selectedIndex
 
         'Tooltips
         m_Tooltip.RemoveAll()
@@ -298,6 +300,15 @@ Partial Public Class UserLevelResetPassword
         ' This runs on every failure, so the button is enabled even when the user level could not
         ' be read.
         SetStateToInitial()
+    End Sub
+#End Region
+
+#Region "Sub UserLevelResetPassword_Disposed"
+    Private Sub UserLevelResetPassword_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
     End Sub
 #End Region
 
