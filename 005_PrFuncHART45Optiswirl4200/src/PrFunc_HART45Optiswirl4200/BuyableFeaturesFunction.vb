@@ -318,6 +318,12 @@ Public Class BuyableFeaturesFunction
         End If
     End Sub
 
+    Private Sub BuyableFeaturesFunction_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 
 End Namespace

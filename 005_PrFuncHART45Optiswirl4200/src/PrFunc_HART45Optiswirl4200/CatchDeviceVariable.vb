@@ -924,5 +924,11 @@ Public Class CatchDeviceVariable
     End Sub
 
 
+    Private Sub CatchDeviceVariable_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace

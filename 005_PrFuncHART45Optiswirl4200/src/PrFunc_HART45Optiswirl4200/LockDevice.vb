@@ -377,5 +377,11 @@ Partial Public Class LockDevice
     End Sub
 
 
+    Private Sub LockDevice_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace

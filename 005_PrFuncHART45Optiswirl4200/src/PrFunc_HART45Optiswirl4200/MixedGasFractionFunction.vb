@@ -465,5 +465,11 @@ Namespace PrFunc_HART45Optiswirl4200
 
 #End Region
 
+    Private Sub MixedGasFractionFunction_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace

@@ -675,5 +675,11 @@ Partial Public Class TotalizerFunctions
 
 #End Region
 
+    Private Sub TotalizerFunctions_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace

@@ -366,5 +366,11 @@ Public Class UserLevelChangePassword
 
 #End Region
 
+    Private Sub UserLevelChangePassword_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace

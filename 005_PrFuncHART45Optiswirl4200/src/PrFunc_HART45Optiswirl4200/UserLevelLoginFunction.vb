@@ -395,5 +395,11 @@ Public Class UserLevelLoginFunction
     End Sub
 #End Region
 
+    Private Sub UserLevelLoginFunction_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_Tooltip IsNot Nothing Then
+            m_Tooltip.Dispose()
+            m_Tooltip = Nothing
+        End If
+    End Sub
 End Class
 End Namespace
