@@ -111,7 +111,11 @@ Friend Class CHARTCurrentOutputCalibration
                 ' Once the device is in simulation mode, stepping back is blocked.
                 Me.CJaldetoProgressBar1.BackButton.Enabled = False
                 Me.TextBox1.Text = "4"
-                EnterSimulationMode()
+                If Not EnterSimulationMode() Then
+                    Me.CJaldetoProgressBar1.BackButton.Enabled = True
+                    State = 1
+                    Exit Sub
+                End If
                 Me.CJaldetoLabel2.Visible = True
                 Me.TextBox1.Visible = True
                 Me.Label2.Visible = True
@@ -136,7 +140,7 @@ Friend Class CHARTCurrentOutputCalibration
 
     ''' <summary>
     ''' Writes "4" through argument 0 to start simulation at the 4 mA point. Any exception is shown
-    ''' and gives False; StateChanged does not look at the result.
+    ''' and gives False; StateChanged then goes back to state 1.
     ''' </summary>
     Protected Overloads Overrides Function EnterSimulationMode() As Boolean
         Try
