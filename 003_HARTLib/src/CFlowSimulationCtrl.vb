@@ -222,13 +222,17 @@ Partial Friend Class CFlowSimulationCtrl
     End Sub
     ''' <summary>
     ''' Dragging updates the text continuously, but the animation and the owner's notification
-    ''' wait for the mouse release.
+    ''' wait for the mouse release, a key release or the wheel.
     ''' </summary>
-    Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
+    Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.MouseUp, tbr_SimulationValue.KeyUp
         ' Animation aktivieren
         SetAnimation()
         ' Event feuern
         RaiseNewSimulationValueEvent()
+    End Sub
+    ' The slider raises MouseWheel before it moves, so the value is announced afterwards.
+    Private Sub tbr_SimulationValue_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseWheel
+        BeginInvoke(New MethodInvoker(Sub() tbr_SimulationValue_MouseUp(sender, e)))
     End Sub
     ''' <summary>
     ''' This also runs when SetTrackBarValue moves the slider. Position 50 of 100 with limits

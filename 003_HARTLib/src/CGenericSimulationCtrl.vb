@@ -156,11 +156,16 @@ Partial Friend Class CGenericSimulationCtrl
 	End Sub
 
 	''' <summary>
-	''' Only a mouse release announces a value, so a drag writes once. Keyboard and wheel moves
-	''' update SimulationValue without the event.
+	''' A mouse release announces a value, so a drag writes once. Keyboard and wheel moves
+	''' announce it too.
 	''' </summary>
-	Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
+	Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.MouseUp, tbr_SimulationValue.KeyUp
 		RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+	End Sub
+
+	' The slider raises MouseWheel before it moves, so the value is announced afterwards.
+	Private Sub tbr_SimulationValue_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseWheel
+		BeginInvoke(New MethodInvoker(Sub() RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)))
 	End Sub
 
 	Private Sub tbr_SimulationValue_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.ValueChanged
