@@ -263,6 +263,43 @@ Public Class DeviceFunctionTests
     End Sub
 
     <Fact>
+    Public Sub ACalibrationWhoseDeviceFunctionDoesNotEndGivesUpAndStillResetsTheFunction()
+        For Each id In {"TwoPointCalibrateSensorForService", "TwoPointCalibrateCurrentOutForService", "TwoPointCalibrateCurrentInForService"}
+            Start(True, Running)
+            OpenInWindow(id)
+            ' Until step 5 the device's function keeps running, also after a reset: a remaining time set from outside (one
+            ' the device does not give itself) counts from now.
+            Dim keepBusy = Sub()
+                               If Find(Of Panel)("Panel5").Visible Then Return
+                               Frame.Device.SetValue("FunctionState", "3")
+                               Frame.Device.SetValue("FunctionTime", "0.0501")
+                           End Sub
+            keepBusy()
+            AddHandler Frame.Device.WriteAsyncEvent, Sub(e) keepBusy()
+            Dim busy As New Timer With {.Interval = 20}
+            AddHandler busy.Tick, Sub() keepBusy()
+            busy.Start()
+            Dim nextButton = Find(Of Button)("NextButton")
+            nextButton.PerformClick()
+            nextButton.PerformClick()
+            Dim ok = WaitFor(Function() nextButton.Enabled AndAlso Find(Of Panel)("Panel5").Visible AndAlso Idle(), 10000)
+            busy.Stop()
+            Assert.True(ok, id)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ASimulationThatCouldNotStartGivesTheConnectionBackWhenClosed()
+        Start(True)
+        OpenInWindow("FrequencyOutputSimulation")
+        Frame.Device.Answering = False
+        ClickStartStop()
+        Assert.True(WaitFor(Function() Messages.Count = 1))
+        Assert.True(Gui.CloseFunction())
+        Assert.False(Frame.Device.Connected)
+    End Sub
+
+    <Fact>
     Public Sub OfflineTheDialogsSayTheDeviceIsNotConnectedAndTheSimulationsStayInactive()
         Start(False)
         For Each id In {"OneCommandReset", "TotalizerFunctions", "TwoPointCalibrateSensorForService", "TwoPointCalibrateCurrentOutForService", "TwoPointCalibrateCurrentInForService"}

@@ -45,7 +45,7 @@ Public Class DialogTests
     End Sub
 
     <Fact> Public Sub P6_LoginWithTheDevicesPasswordRaisesTheUserLevel()
-        StartDtm(True, "DevicePassword2=0x1234")
+        StartDtm(True, "DevicePassword2=0x1234", "DevicePassword0=0x1111")
         MessageAnswer = DialogResult.Yes
         OpenInWindow("UserLevelLoginFunction")
         Assert.True(Ready("ButtonSetNewUserLevel"))
@@ -58,6 +58,23 @@ Public Class DialogTests
         Assert.Equal(2, Device("UserLevel"))
         Assert.Contains("TXT_ACCESS_LEVEL_SET", Messages)
         Assert.Equal("2", Param("UL_CurrentLevel"))
+
+        ' Going back to the level first read is a change too.
+        Messages.Clear()
+        Combo("ComboBoxNewUserLevel").SelectedIndex = 0
+        Ctl(Of TextBox)("TextBoxPassword1").Text = "1111"
+        Ctl(Of Button)("ButtonSetNewUserLevel").PerformClick()
+        Assert.True(WaitFor(Function() Messages.Contains("TXT_USER_QUESTION_FULL_DOWNLOAD")))
+        Assert.Equal(0, Device("UserLevel"))
+        Assert.Contains("TXT_ACCESS_LEVEL_SET", Messages)
+    End Sub
+
+    <Fact> Public Sub LevelBoxesKeepTheirSelectionWhenTheFrameSetsTheLanguage()
+        StartDtm(False)
+        OpenInWindow("UserLevelChangePassword")
+        Assert.Equal(0, Combo("ComboBoxCurrentUserLevel").SelectedIndex)
+        OpenInWindow("UserLevelLoginFunction")
+        Assert.Equal(0, Combo("ComboBoxNewUserLevel").SelectedIndex)
     End Sub
 
     <Fact> Public Sub P7_ChangePasswordOfTheCurrentLevel()

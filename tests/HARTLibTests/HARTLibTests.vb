@@ -100,6 +100,12 @@ Public Class HARTLibTests
         Assert.True(WaitFor(Function() Device("DV_Properties.1") = "128"))
         Assert.Equal("1", Device("DV_Code"))
         Assert.Equal(-40.0, CDbl(Device("DV_Value")))
+        ' A slider moved with the keyboard sends its value too.
+        Assert.True(WaitFor(Function() ctrl.Enabled))
+        Dim slider = CType(Find(ctrl, "tbr_SimulationValue"), TrackBar)
+        slider.Value = 50
+        Raise(slider, "OnKeyUp", New KeyEventArgs(Keys.Right))
+        Assert.True(WaitFor(Function() CDbl(Device("DV_Value")) <> -40.0))
     End Sub
 
     <Fact>
@@ -220,6 +226,16 @@ Public Class HARTLibTests
     End Sub
 
     <Fact>
+    Public Sub OverviewWithTheStatusDisplayOffReadsNothingWhenAValueIsSelected()
+        StartDtm(False)
+        Frame.SetValue("StatusDisplayEnabled=0")
+        Dim ctrl = Open("HARTDiagnosisOverview", False)
+        Dim menu = Find(ctrl, "pbx_ValueSelection").ContextMenuStrip
+        CType(menu.Items(menu.Items.Count - 1), ToolStripMenuItem).PerformClick()
+        Assert.Equal("HARTLib.StatusUpdateDisabled", Find(ctrl, "lbl_DeviceStatus").Text)
+    End Sub
+
+    <Fact>
     Public Sub SimulationPanelShowsASimulationAlreadyRunningInTheDevice()
         StartDtm()
         Frame.SetValue("DV_Properties.0=128")
@@ -227,6 +243,20 @@ Public Class HARTLibTests
         Assert.Equal("HARTLib.SIM_Active", Find(ctrl, "lbl_SimStatus").Text)
         ClickPicture(Find(ctrl, "CSimulationButton1"))
         Assert.True(WaitFor(Function() Device("DV_Properties.0") = "0"))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheSimulationWhileAValueIsWrittenKeepsItOpenThenStopsTheSimulation()
+        Dim ctrl = SimPanel("HARTFlowSimulation", True)
+        ClickPicture(Find(ctrl, "CSimulationButton1"))
+        Assert.True(WaitFor(Function() Device("DV_Properties.0") = "128" AndAlso ctrl.Enabled))
+        Dim slider = CType(Find(ctrl, "tbr_SimulationValue"), TrackBar)
+        slider.Value = 50
+        MouseUp(slider)
+        Assert.False(Gui.CloseFunction())
+        Assert.True(WaitFor(Function() ctrl.Enabled))
+        Assert.True(Gui.CloseFunction())
+        Assert.True(WaitFor(Function() Device("DV_Properties.0") = "0" AndAlso Not Frame.Device.Connected))
     End Sub
 
     <Fact>

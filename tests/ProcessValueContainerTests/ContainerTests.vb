@@ -121,6 +121,19 @@ Public Class ContainerTests
         Assert.Equal(count - 1, Latest(win))
         LoadOrSave(win, "Save", m_File & ".2.csv", 2)
         Assert.Equal(lines, File.ReadAllLines(m_File & ".2.csv"))
+
+        ' A file that is no record file leaves the records as they are (its error box is closed).
+        File.WriteAllText(m_File & ".bad.mvr", "no record file")
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                    If box Is Nothing Then Return
+                                    closer.Stop()
+                                    box.Close()
+                                End Sub
+        closer.Start()
+        LoadOrSave(win, "Load", m_File & ".bad.mvr", 1)
+        Assert.Equal(count - 1, Latest(win))
     End Sub
 
     <Fact>
@@ -134,6 +147,16 @@ Public Class ContainerTests
         Assert.True(WaitFor(Function() Not record.Checked, 15000))
         Assert.Equal(2, ErrorList(win).Items.Count)
         Assert.All(ErrorList(win).Items.Cast(Of String)(), Sub(m) Assert.EndsWith("ErrorAsyncEvent", m))
+
+        ' The same while the NE107 status is read (its mapping item no longer answers).
+        m_Gui.CloseFunction()
+        win = Open(True)
+        CType(Find(win, "NumericUpDown1"), NumericUpDown).Value = 1
+        Frame.Device.SetValue("PVC_NE107Mapping", Nothing)
+        record = Button(win, "Record")
+        record.PerformClick()
+        Assert.True(WaitFor(Function() Not record.Checked, 15000))
+        Assert.Equal(2, ErrorList(win).Items.Count)
     End Sub
 
     <Fact>
