@@ -11,8 +11,6 @@ Partial Public Class CPVCSpecificEnthalpy
 
     Private Const NAME_SPECIFIC_ENTHALPY As String = "Trend.SpecificEnthalpy"
 
-    Private m_LastAddedIndex As Integer = -1
-
     Public Sub New()
         MyBase.New()
 
@@ -104,7 +102,7 @@ Partial Public Class CPVCSpecificEnthalpy
                 t_TrendData = m_StorageManager.GetLatestData
 
                 m_TrendCtrl.AddValues(t_TrendData.TimeStamp, New Double() {t_TrendData.MeasurementValues.SpecificEnthalpyValue})
-                m_LastAddedIndex = m_StorageManager.GetLatestDataIndex
+                m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
                 m_TrendCtrl.AutoScale()
                 m_TrendCtrl.UnitText = "J/kg"
                 m_TrendCtrl.YAxisText = "[UNIT]"
@@ -126,21 +124,19 @@ Partial Public Class CPVCSpecificEnthalpy
             ' is valid.
             If m_StorageManager.GetCurrentIndex = -1 Then
                 m_TrendCtrl.Clear()
+                m_LoadedIndexCount = 0
             Else
                 ' check if we need to add some values
-                If m_TrendCtrl.Count = 0 Then
-                    m_LastAddedIndex = -1
-                End If
-                If m_StorageManager.GetLatestDataIndex > m_LastAddedIndex Then
+                If m_StorageManager.GetLatestDataIndex + 1 > m_LoadedIndexCount Then
                     'we need to add some data
                     ' idx = index of data in storage
                     Dim TrendData As CTrendData
                     Dim idx As Integer
 
-                    ' Appends from the storage index after the last appended record up to the latest
-                    ' index. Example: nothing appended yet and latest index 2 add records 0, 1 and 2.
+                    ' Appends from the first storage index not yet loaded up to the latest index.
+                    ' Example: nothing loaded yet and latest index 2 add records 0, 1 and 2.
                     ' Missing records add no point.
-                    For idx = m_LastAddedIndex + 1 To m_StorageManager.GetLatestDataIndex
+                    For idx = m_LoadedIndexCount To m_StorageManager.GetLatestDataIndex
                         If Not m_StorageManager.GetDataByIndex(idx) Is Nothing Then
                             TrendData = m_StorageManager.GetDataByIndex(idx)
                             m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {TrendData.MeasurementValues.SpecificEnthalpyValue})
@@ -149,7 +145,7 @@ Partial Public Class CPVCSpecificEnthalpy
                             m_TrendCtrl.YAxisText = "[UNIT]"
                         End If
                     Next
-                    m_LastAddedIndex = m_StorageManager.GetLatestDataIndex
+                    m_LoadedIndexCount = m_StorageManager.GetLatestDataIndex + 1
                 End If
 
                 ' The cursor is set only after catching up, so it can point at a record that was
