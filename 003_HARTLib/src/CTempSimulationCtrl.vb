@@ -184,11 +184,7 @@ Partial Friend Class CTempSimulationCtrl
     ''' Raised when the mouse is released, so a drag produces one notification. Wheel and
     ''' key changes to the slider raise it too.
     ''' </summary>
-    Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
-        RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
-    End Sub
-
-    Private Sub tbr_SimulationValue_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbr_SimulationValue.KeyUp
+    Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.MouseUp, tbr_SimulationValue.KeyUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
     End Sub
 
