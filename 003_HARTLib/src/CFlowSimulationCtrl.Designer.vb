@@ -133,7 +133,6 @@ Partial Friend Class CFlowSimulationCtrl
         '
         Me.tbx_SimulationValue.Location = New System.Drawing.Point(279, 278)
         Me.tbx_SimulationValue.Name = "tbx_SimulationValue"
-        Me.tbx_SimulationValue.ReadOnly = True
         Me.tbx_SimulationValue.Size = New System.Drawing.Size(71, 20)
         Me.tbx_SimulationValue.TabIndex = 9
         Me.tbx_SimulationValue.Text = "0"

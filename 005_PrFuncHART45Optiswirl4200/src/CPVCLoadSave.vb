@@ -45,6 +45,7 @@ Public Class CPVCLoadSave
             Dim objects() As Object
             Using objFile As New FileStream(a_Filename, FileMode.Open)
                 Dim objFormatter As New BinaryFormatter()
+                objFormatter.Binder = New CRecordFileBinder()
 
                 objects = objFormatter.Deserialize(objFile)
                 objFile.Close()
@@ -410,6 +411,18 @@ Public Class CPVCLoadSave
 
         Public Function GetRawTable(ByVal a_strTableName As String) As String(,) Implements IKS.DTM.PrivateFunctions.IAppEnvironment.GetRawTable
             Return Nothing
+        End Function
+    End Class
+    ''' <summary>
+    ''' A record file holds only the trend data types of this assembly; any other type is refused.
+    ''' </summary>
+    Private Class CRecordFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim l_Type As Type = GetType(CTrendData).Assembly.GetType(typeName)
+            If l_Type Is Nothing Then Throw New System.Runtime.Serialization.SerializationException(typeName)
+            Return l_Type
         End Function
     End Class
 End Class

@@ -87,6 +87,15 @@ Public Class HARTLibTests
         slider.Value = 50
         MouseUp(slider)
         Assert.True(WaitFor(Function() Device("DV_Value") = "50" AndAlso ctrl.Enabled))
+        ' A value typed into the box and confirmed with Enter is sent too.
+        Dim box = Find(ctrl, "tbx_SimulationValue")
+        box.Focus()
+        Dim wndProc = GetType(TextBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each key In "25"
+            wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)})
+        Next
+        Raise(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Assert.True(WaitFor(Function() Device("DV_Value") = "25" AndAlso ctrl.Enabled))
         ClickPicture(Find(ctrl, "CSimulationButton1"))
         Assert.True(WaitFor(Function() Find(ctrl, "lbl_SimStatus").Text = "HARTLib.SIM_Inactive"))
         Assert.Equal({"0", "0", "0"}, {Device("DV_Properties.0"), Device("DV_Command"), Device("DV_Value")})

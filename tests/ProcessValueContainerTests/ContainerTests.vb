@@ -134,6 +134,15 @@ Public Class ContainerTests
         closer.Start()
         LoadOrSave(win, "Load", m_File & ".bad.mvr", 1)
         Assert.Equal(count - 1, Latest(win))
+
+        ' So does a record file that holds other types than the trend data.
+        Using other = File.Create(m_File & ".other.mvr")
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(other, New Object() {New Version(1, 0)})
+        End Using
+        closer.Start()
+        LoadOrSave(win, "Load", m_File & ".other.mvr", 1)
+        closer.Stop()
+        Assert.Equal(count - 1, Latest(win))
     End Sub
 
     <Fact>
